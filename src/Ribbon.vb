@@ -98,7 +98,11 @@ Public Class Ribbon
 
     Public Sub EditLicense(ByVal control As Microsoft.Office.Core.IRibbonControl)
         'Lizenz editieren
-        OpenFormLicense()
+        If pIsUserLicense Then
+            ShowUserLicense()
+        Else
+            OpenFormLicense()
+        End If
     End Sub
 
     Public Sub LoadTeamViewer(ByVal control As Microsoft.Office.Core.IRibbonControl)

@@ -20,7 +20,7 @@ Public Class ThisAddIn
     Public Sub ThisAddIn_Shutdown()
     End Sub
 
-    Protected Friend Function CreateRibbonExtensibilityObject() As IRibbonExtensibility
+    Public Function CreateRibbonExtensibilityObject() As IRibbonExtensibility
         Return New Ribbon
     End Function
 

@@ -1104,7 +1104,7 @@ Public Class clsCheckLicense
 
     End Function
 
-    Private Function AES_Encrypt(ByVal bytesToBeEncrypted() As Byte, ByVal passwordBytes() As Byte, SaltBytes() As Byte) As Byte()
+    Friend Shared Function AES_Encrypt(ByVal bytesToBeEncrypted() As Byte, ByVal passwordBytes() As Byte, SaltBytes() As Byte) As Byte()
 
         AES_Encrypt = Nothing
 
@@ -1642,7 +1642,7 @@ Public Class clsCheckLicense
 
             Using lHttpClient As New HttpClient
 
-                Using lResponse As HttpResponseMessage = Await lHttpClient.PostAsync("https://licensing.example/api/GetLicenseVersionSerienbriefPdf?code=YOUR_FUNCTION_KEY", lStringContent)
+                Using lResponse As HttpResponseMessage = Await lHttpClient.PostAsync(If(Environment.GetEnvironmentVariable("SERIENBRIEFPDF_LICENSE_URL"), "https://licensing.example/api/GetLicenseVersionSerienbriefPdf?code=YOUR_FUNCTION_KEY"), lStringContent)
 
                     Using content As HttpContent = lResponse.Content
 

@@ -531,6 +531,54 @@ Partial Public Class clsMailmergeDocument
         End If
     End Function
     ''' <summary>
+    ''' Puts a content control with this tag and style into its own paragraph, at the end of the
+    ''' document or at the cursor. It holds one merge field per field, separated by
+    ''' _cDelimiterControlRangeText, so after the merge its text is the record's values in that order.
+    ''' </summary>
+    Private Sub CreateControlControlForMailMergeFields(ContentControlTag As String, StyleName As String, MailMergeFields As List(Of String))
+        Dim rng As Word.Range
+        Dim rngField As Word.Range
+        Dim objControl As Word.ContentControl
+        If _InsertContentControlAtEndOfDocument Then
+            rng = _doc.Content
+            rng.InsertParagraphAfter()
+            rng.Collapse(WdCollapseDirection.wdCollapseEnd)
+        Else
+            rng = Globals.ThisAddIn.Application.Selection.Range
+            rng.Collapse(WdCollapseDirection.wdCollapseStart)
+            rng.InsertParagraphAfter()
+            rng.InsertParagraphAfter()
+            rng.SetRange(rng.Start + 1, rng.Start + 1)
+        End If
+        objControl = _doc.ContentControls.Add(WdContentControlType.wdContentControlRichText, rng)
+        objControl.Tag = ContentControlTag
+        objControl.Title = ContentControlTag
+        objControl.Range.Style = StyleName
+        For i = 0 To MailMergeFields.Count - 1
+            If i > 0 Then
+                objControl.Range.InsertAfter(_cDelimiterControlRangeText)
+            End If
+            rngField = objControl.Range
+            rngField.Collapse(WdCollapseDirection.wdCollapseEnd)
+            _doc.Fields.Add(rngField, WdFieldType.wdFieldMergeField, MailMergeFields(i), False)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The values held by the field-list control inside the range, split at the delimiter, in the
+    ''' order the control holds its fields; Nothing when the range holds no such control.
+    ''' </summary>
+    Public Function GetFieldValuesFromContentControl(ByRef rng As Word.Range) As List(Of String)
+        GetFieldValuesFromContentControl = Nothing
+        For Each objControl As Word.ContentControl In rng.ContentControls
+            If String.Compare(objControl.Tag, _cContentControlNameFields, True) = 0 Then
+                GetFieldValuesFromContentControl = New List(Of String)(objControl.Range.Text.Split(_cDelimiterControlRangeText))
+                Exit For
+            End If
+        Next
+    End Function
+
+    ''' <summary>
     ''' Returns True when the style already exists or was just created. A failed creation surfaces
     ''' as an exception from Styles.Add, not as False.
     ''' </summary>

@@ -88,6 +88,109 @@ Public Class clsPdfFile
     End Sub
 
     ''' <summary>
+    ''' Exports one PDF per record of the main document itself, without merging: each record of the
+    ''' range (the active one, or FromRecord to ToRecord, at most MaxFiles when that is set) becomes
+    ''' the active record, so the document shows its values, and the placeholders get that record's
+    ''' field values. A record with an empty value for a placeholder gets no file. Results go to the
+    ''' counters, Messages and, when enabled, PdfFilesToOpen and ValuesSerienmail.
+    ''' </summary>
+    Public Sub CreatePdfFiles()
+        Dim strMessageExistingFile As String = My.Resources.clsMailmergeDocumentStrings.MessageExistingFile
+        Dim strMessageMissingValueForPlaceholder As String = My.Resources.clsMailmergeDocumentStrings.MessageMissingValueForPlaceholder
+        Dim strErrorMessageFilenameTooLong As String = My.Resources.clsMailmergeDocumentStrings.ErrorMessageFilenameTooLong
+        Dim strMessageError As String = My.Resources.clsMailmergeDocumentStrings.MessageError
+        Dim intFromRecord As Integer = _FromRecord
+        Dim intToRecord As Integer = _ToRecord
+        Dim intCountRecords As Integer = 0
+        Dim strPdfFilename As String
+        Dim options As clsOptionsPdfFile = If(_OptionsPdfFile, New clsOptionsPdfFile With {.IncludeDocProps = True, .DocStructureTags = True, .BitmapMissingFonts = True, .PdfACompatible = False})
+
+        If _ShowPdfFile Then
+            _PdfFilesToOpen = New List(Of String)
+        End If
+        _Messages = New List(Of MessageModel)
+
+        Try
+            With _doc.MailMerge.DataSource
+                If _IsCurrentRecord Then
+                    intFromRecord = .ActiveRecord
+                    intToRecord = .ActiveRecord
+                End If
+
+                For intRecord As Integer = intFromRecord To intToRecord
+                    If _MaxFiles > 0 AndAlso intCountRecords >= _MaxFiles Then
+                        Exit For
+                    End If
+                    intCountRecords += 1
+                    .ActiveRecord = intRecord
+
+                    _PlaceholdersDirectoryValues = GetPlaceholderValues(_PlaceholdersDirectory)
+                    _PlaceholdersFilenameValues = GetPlaceholderValues(_PlaceholdersFilename)
+                    strPdfFilename = Nothing
+                    If Not _PlaceholdersDirectoryValues.Contains(String.Empty) AndAlso Not _PlaceholdersFilenameValues.Contains(String.Empty) Then
+                        strPdfFilename = GetFilenamePdf()
+                    End If
+
+                    If String.IsNullOrEmpty(strPdfFilename) Then
+                        _CountMissingValuesForPlaceholders += 1
+                        _Messages.Add(New MessageModel() With {.RecordNumber = intRecord, .MessageText = strMessageMissingValueForPlaceholder})
+                    Else
+                        If _WithSerienmail Then
+                            ' Row 0 holds the field names, the last column the path of the PDF file.
+                            For i = 0 To _ValuesSerienmail.GetUpperBound(1) - 1
+                                _ValuesSerienmail(intCountRecords, i) = .DataFields(_ValuesSerienmail(0, i).ToString).Value
+                            Next
+                            _ValuesSerienmail(intCountRecords, _ValuesSerienmail.GetUpperBound(1)) = strPdfFilename
+                        End If
+
+                        If strPdfFilename.Length > _cMaxLengthFilename Then
+                            _CountErrors += 1
+                            _Messages.Add(New MessageModel() With {.RecordNumber = intRecord, .MessageText = String.Format(strErrorMessageFilenameTooLong, strPdfFilename, _cMaxLengthFilename)})
+                        ElseIf _CreateNewPdfFile Then
+                            _doc.ExportAsFixedFormat(strPdfFilename, WdExportFormat.wdExportFormatPDF, False, WdExportOptimizeFor.wdExportOptimizeForPrint, WdExportRange.wdExportAllDocument, 1, 1, WdExportItem.wdExportDocumentContent, options.IncludeDocProps, True, WdExportCreateBookmarks.wdExportCreateNoBookmarks, options.DocStructureTags, options.BitmapMissingFonts, options.PdfACompatible)
+                            _CountFilesCreated += 1
+                            If _ShowPdfFile AndAlso _CountFilesCreated <= 3 Then
+                                _PdfFilesToOpen.Add(strPdfFilename)
+                            End If
+                        Else
+                            _CountFilesSkipped += 1
+                            _Messages.Add(New MessageModel() With {.RecordNumber = intRecord, .MessageText = String.Format(strMessageExistingFile, strPdfFilename)})
+                        End If
+                    End If
+
+                    RaiseEvent DocumentChecked(intCountRecords)
+                Next
+            End With
+        Catch ex As Exception
+            _CountErrors += 1
+            Throw New Exception(String.Format(strMessageError, intCountRecords, ex.Message))
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The active record's value for each placeholder, in the placeholders' order; a system-date
+    ''' placeholder gets the date text, the same for every record.
+    ''' </summary>
+    Private Function GetPlaceholderValues(Placeholders As List(Of String)) As List(Of String)
+        Dim values As New List(Of String)
+
+        If Placeholders IsNot Nothing Then
+            For Each Placeholder As String In Placeholders
+                If Placeholder.StartsWith(clsFunctions.GetSystemDatePrefix()) Then
+                    If String.IsNullOrEmpty(_SystemDateStringFilename) Then
+                        _SystemDateStringFilename = clsFunctions.GetSystemDateStringForPlaceholder(Placeholder)
+                    End If
+                    values.Add(_SystemDateStringFilename)
+                Else
+                    values.Add(_doc.MailMerge.DataSource.DataFields(Placeholder).Value)
+                End If
+            Next
+        End If
+
+        Return values
+    End Function
+
+    ''' <summary>
     ''' Example: Directory "C:\Out\&lt;City&gt;", Filename "Letter &lt;No&gt;" and the values
     ''' "Berlin" and "7" give "C:\Out\Berlin\Letter 7.pdf", if the name checks leave them unchanged.
     ''' If that file exists, SkipFile returns it with _CreateNewPdfFile False and OverwriteFile

@@ -339,6 +339,13 @@ Partial Public Class frmCreatePdf
 		ValidateTextboxOnInteger(Me.tboFrom, e, True)
 	End Sub
 
+	''' <summary>
+	''' Opens the PDF options dialog with the current options.
+	''' </summary>
+	Private Sub btnOptionsPdfFile_Click(sender As Object, e As EventArgs) Handles btnOptionsPdfFile.Click
+		OpenFormOptionsPdfFile()
+	End Sub
+
 #End Region
 
 #Region " Kontextmenü"
@@ -381,6 +388,224 @@ Partial Public Class frmCreatePdf
 	Private Sub InitializeControls()
 
 	End Sub
+
+	''' <summary>
+	''' For "all records" and "current record" the range boxes are locked and show the activated
+	''' record range; only the from/to choice unlocks them (see rdbFromTo_CheckedChanged).
+	''' </summary>
+	Private Sub ResetTextboxesFormTo(rdb As RadioButton)
+		If rdb.Checked Then
+			Me.tboFrom.Text = _FirstActivatedRecordNumber.ToString()
+			Me.tboTo.Text = _LastActivatedRecordNumber.ToString()
+			Me.tboFrom.Enabled = False
+			Me.tboTo.Enabled = False
+		End If
+	End Sub
+
+	''' <summary>
+	''' Page 1: folder and file name must be given and usable, and every &lt;Placeholder&gt; in
+	''' them must be a merge field of the document; a system date &lt;SD_...&gt; is allowed in the
+	''' file name. Fills _PlaceholdersDirectory and _PlaceholdersFilename; on failure
+	''' _ErrorMessage says why.
+	''' </summary>
+	Private Function CheckPanelPdfFiles() As Boolean
+		Dim directory As String = Me.tboOrdner.Text.Trim()
+		Dim filename As String = Me.tboDateiname.Text.Trim()
+		Dim placeholdersDirectory As New List(Of String)
+		Dim placeholdersFilename As New List(Of String)
+
+		_ErrorMessage = Nothing
+		_PlaceholdersDirectory = Nothing
+		_PlaceholdersFilename = Nothing
+
+		If directory.Length = 0 Then
+			_ErrorMessage = My.Resources.frmCreatePdfStrings.MessageMissingDirectoryPdfFile
+		ElseIf GetNameWithoutExtension(filename, _cExtensionPdf).Trim().Length = 0 Then
+			_ErrorMessage = _cMessageMissingFilename
+		ElseIf Not GetPlaceholders(directory, placeholdersDirectory) Then
+			_ErrorMessage = String.Format(_cMessageInvalidPlaceholder, directory)
+		ElseIf Not GetPlaceholders(filename, placeholdersFilename) Then
+			_ErrorMessage = String.Format(_cMessageInvalidPlaceholder, filename)
+		Else
+			Dim fixedDirectory As String = RemovePlaceholders(directory, placeholdersDirectory)
+			Dim fixedFilename As String = RemovePlaceholders(filename, placeholdersFilename)
+
+			If Not IO.Path.IsPathRooted(fixedDirectory) OrElse fixedDirectory.IndexOfAny(IO.Path.GetInvalidPathChars()) >= 0 Then
+				_ErrorMessage = String.Format(_cMessageInvalidDirectory, directory)
+			ElseIf clsFunctions.HasFilenameInvalidCharacters(fixedFilename) Then
+				_ErrorMessage = String.Format(_cMessageInvalidFilename, filename)
+			Else
+				For Each placeholder As String In placeholdersDirectory
+					If placeholder.StartsWith(clsFunctions.GetSystemDatePrefix()) Then
+						_ErrorMessage = String.Format(_cMessageSystemDateInDirectory, placeholder)
+						Exit For
+					ElseIf GetMailmergeFieldName(placeholder) Is Nothing Then
+						_ErrorMessage = String.Format(_cMessageUnknownPlaceholder, placeholder)
+						Exit For
+					End If
+				Next
+
+				If String.IsNullOrEmpty(_ErrorMessage) Then
+					For Each placeholder As String In placeholdersFilename
+						If Not placeholder.StartsWith(clsFunctions.GetSystemDatePrefix()) AndAlso GetMailmergeFieldName(placeholder) Is Nothing Then
+							_ErrorMessage = String.Format(_cMessageUnknownPlaceholder, placeholder)
+							Exit For
+						End If
+					Next
+				End If
+			End If
+		End If
+
+		If Not String.IsNullOrEmpty(_ErrorMessage) Then
+			Return False
+		End If
+
+		_PlaceholdersDirectory = placeholdersDirectory
+		_PlaceholdersFilename = placeholdersFilename
+
+		Return True
+	End Function
+
+	''' <summary>
+	''' Collects the names between "&lt;" and "&gt;" once each, in their order, e.g. "&lt;Ort&gt;\&lt;Name&gt;"
+	''' gives Ort and Name. False when a bracket is unpaired or nested or a name is empty.
+	''' </summary>
+	Private Function GetPlaceholders(Text As String, Placeholders As List(Of String)) As Boolean
+		Dim position As Integer
+		Dim closing As Integer
+		Dim name As String
+
+		Do While position < Text.Length
+			If Text(position) = ">"c Then
+				Return False
+			ElseIf Text(position) = "<"c Then
+				closing = Text.IndexOf(">"c, position + 1)
+				If closing < 0 Then
+					Return False
+				End If
+				name = Text.Substring(position + 1, closing - position - 1)
+				If name.Trim().Length = 0 OrElse name.IndexOf("<"c) >= 0 Then
+					Return False
+				End If
+				If Not Placeholders.Contains(name) Then
+					Placeholders.Add(name)
+				End If
+				position = closing + 1
+			Else
+				position += 1
+			End If
+		Loop
+
+		Return True
+	End Function
+
+	''' <summary>
+	''' The text with each placeholder replaced by its bare name, so the fixed part can be checked
+	''' for characters a path does not allow.
+	''' </summary>
+	Private Function RemovePlaceholders(Text As String, Placeholders As List(Of String)) As String
+		Dim result As String = Text
+
+		For Each placeholder As String In Placeholders
+			result = result.Replace("<" & placeholder & ">", "X")
+		Next
+
+		Return result
+	End Function
+
+	''' <summary>
+	''' The name without a trailing extension of any case, e.g. ".pdf" gives an empty name.
+	''' </summary>
+	Private Function GetNameWithoutExtension(Filename As String, Extension As String) As String
+		If Filename.EndsWith(Extension, StringComparison.OrdinalIgnoreCase) Then
+			Return Filename.Substring(0, Filename.Length - Extension.Length)
+		End If
+
+		Return Filename
+	End Function
+
+	''' <summary>
+	''' The document's spelling of a merge field name compared without case, or Nothing when the
+	''' document has no such field.
+	''' </summary>
+	Private Function GetMailmergeFieldName(Name As String) As String
+		If _MailmergeFieldNames IsNot Nothing Then
+			For Each field As clsMailmergeField In _MailmergeFieldNames
+				If String.Compare(field.FieldName, Name, True) = 0 Then
+					Return field.FieldName
+				End If
+			Next
+		End If
+
+		Return Nothing
+	End Function
+
+	''' <summary>
+	''' Page 2: with a workbook at least one field must be ticked, and when it is saved, folder and
+	''' file name must be given. Sizes _arrSerienmail through GetSelectedMailmergeFieldsForSerienmail.
+	''' </summary>
+	Private Function CheckPanelSerienmail() As Boolean
+		Dim result As Boolean = True
+
+		_ErrorMessage = Nothing
+
+		' Takes over a tick still being edited in the grid.
+		Me.dgvFields.EndEdit()
+
+		If Not Me.rdbNoCreating.Checked Then
+			Try
+				If GetSelectedMailmergeFieldsForSerienmail() = 0 Then
+					_ErrorMessage = _cMessageNoFieldsSerienmail
+				ElseIf Me.rdbCreatingWithSaving.Checked Then
+					If Me.tboDirectoryWorkbook.Text.Trim().Length = 0 Then
+						_ErrorMessage = _cMessageMissingDirectoryWorkbook
+					ElseIf Not IO.Path.IsPathRooted(Me.tboDirectoryWorkbook.Text.Trim()) OrElse Me.tboDirectoryWorkbook.Text.IndexOfAny(IO.Path.GetInvalidPathChars()) >= 0 Then
+						_ErrorMessage = String.Format(_cMessageInvalidDirectory, Me.tboDirectoryWorkbook.Text)
+					ElseIf GetNameWithoutExtension(Me.tboFilenameWorkbook.Text.Trim(), _cExtensionXlsx).Trim().Length = 0 Then
+						_ErrorMessage = _cMessageMissingFilenameWorkbook
+					ElseIf clsFunctions.HasFilenameInvalidCharacters(Me.tboFilenameWorkbook.Text) Then
+						_ErrorMessage = String.Format(_cMessageInvalidFilename, Me.tboFilenameWorkbook.Text)
+					End If
+				End If
+			Catch ex As Exception
+				_ErrorMessage = ex.Message
+			End Try
+
+			If Not String.IsNullOrEmpty(_ErrorMessage) Then
+				result = False
+			End If
+		End If
+
+		Return result
+	End Function
+
+	''' <summary>
+	''' Page 3: a from/to range must lie in the activated record range, the first number not above
+	''' the last. With a workbook, _arrSerienmail is sized again for the range now chosen.
+	''' </summary>
+	Private Function CheckPanelOptions() As Boolean
+		Dim fromRecord As Integer
+		Dim toRecord As Integer
+
+		_ErrorMessage = Nothing
+
+		If Me.rdbFromTo.Checked Then
+			If Not Integer.TryParse(Me.tboFrom.Text, fromRecord) OrElse Not Integer.TryParse(Me.tboTo.Text, toRecord) OrElse
+				fromRecord < _FirstActivatedRecordNumber OrElse fromRecord > _LastActivatedRecordNumber OrElse
+				toRecord < _FirstActivatedRecordNumber OrElse toRecord > _LastActivatedRecordNumber Then
+
+				_ErrorMessage = String.Format(My.Resources.frmCreatePdfStrings.cMeldung, _FirstActivatedRecordNumber, _LastActivatedRecordNumber)
+			ElseIf fromRecord > toRecord Then
+				_ErrorMessage = _cMessageFromGreaterThanTo
+			End If
+		End If
+
+		If String.IsNullOrEmpty(_ErrorMessage) AndAlso Not Me.rdbNoCreating.Checked Then
+			GetSelectedMailmergeFieldsForSerienmail()
+		End If
+
+		Return String.IsNullOrEmpty(_ErrorMessage)
+	End Function
 
 	''' <summary>
 	''' The file name starts as the bare PDF extension constant. Demo mode disables the from/to
@@ -1007,4 +1232,57 @@ Partial Public Class frmCreatePdf
 
 		Return result
 	End Function
+
+	''' <summary>
+	''' For a merge result document: the fields named in its filename document variable, in that
+	''' order, which is the order of the values in each section's content control. False when there
+	''' are none; errors go to tboNotes as in GetMailmergeFieldNames.
+	''' </summary>
+	Private Function GetMailmergeFieldNamesFromMailmergeDocument() As Boolean
+		Dim result As Boolean
+		Dim repo As DocumentVariableRepository
+		Dim variable As DocumentVariableModel
+		Dim fields As New List(Of clsMailmergeField)
+
+		Try
+			repo = New DocumentVariableRepository(_doc)
+			variable = repo.GetDocumentVariables().Where(Function(var) var.VariableName = clsFunctions.GetDocumentVariableFilename()).FirstOrDefault
+
+			If variable IsNot Nothing AndAlso Not String.IsNullOrEmpty(variable.Value) AndAlso variable.Value.Trim().Length > 0 Then
+				For Each name As String In variable.Value.Split(";"c)
+					fields.Add(New clsMailmergeField With {.FieldName = name, .CaptionSerienmail = name, .ApplyFieldToSerienmail = True})
+				Next
+			End If
+
+			_MailmergeFieldNames = fields
+			result = fields.Count > 0
+		Catch ex As Exception
+			result = False
+			tboNotes.Text = ex.Message
+		End Try
+
+		Return result
+	End Function
+
+	''' <summary>
+	''' Shows _MailmergeFieldNames in dgvFields: the field name (read only), the caption for the
+	''' workbook (to edit) and, in column index 2, the box that takes the field into the workbook.
+	''' </summary>
+	Private Sub ChangeSettingsDatagridView()
+		With Me.dgvFields
+			.AutoGenerateColumns = False
+			.Columns.Clear()
+			.Columns.Add(New DataGridViewTextBoxColumn With {.Name = "colFieldName", .DataPropertyName = "FieldName", .HeaderText = "Seriendruckfeld", .ReadOnly = True, .AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill})
+			.Columns.Add(New DataGridViewTextBoxColumn With {.Name = "colCaptionSerienmail", .DataPropertyName = "CaptionSerienmail", .HeaderText = "Spaltenüberschrift", .AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill})
+			.Columns.Add(New DataGridViewCheckBoxColumn With {.Name = "colApplyFieldToSerienmail", .DataPropertyName = "ApplyFieldToSerienmail", .HeaderText = "Übernehmen", .Width = 80})
+			.DataSource = New BindingList(Of clsMailmergeField)(_MailmergeFieldNames)
+		End With
+	End Sub
+
+	''' <summary>
+	''' Lists the field names in lboMailMergeFields; its SelectedValue is the name.
+	''' </summary>
+	Private Sub FillListboxMailmergeFields()
+		Me.lboMailMergeFields.DataSource = _MailmergeFieldNames.Select(Function(field) field.FieldName).ToList()
+	End Sub
 End Class

@@ -291,6 +291,185 @@ Partial Public Class frmCreatePdf
     End Function
 
     ''' <summary>
+    ''' The fields each record must carry, in a fixed order (the values are found by position):
+    ''' the fields of the placeholders in folder and file name and, with a workbook, the ticked
+    ''' Serienmail fields, each once. A merge result document carries the fields named in its
+    ''' document variable, so these are returned unchanged.
+    ''' </summary>
+    Private Function GetRequiredMailMergeFields() As List(Of String)
+        Dim result As New List(Of String)
+        If _IsMailmergeResultDocument Then
+            For Each field As clsMailmergeField In _MailmergeFieldNames
+                result.Add(field.FieldName)
+            Next
+        Else
+            Dim placeholders As New List(Of String)
+            If _PlaceholdersDirectory IsNot Nothing Then
+                placeholders.AddRange(_PlaceholdersDirectory)
+            End If
+            If _PlaceholdersFilename IsNot Nothing Then
+                placeholders.AddRange(_PlaceholdersFilename)
+            End If
+            For Each placeholder As String In placeholders
+                If Not placeholder.StartsWith(clsFunctions.GetSystemDatePrefix()) Then
+                    AddRequiredMailMergeField(result, GetMailmergeFieldName(placeholder))
+                End If
+            Next
+            If Not rdbNoCreating.Checked Then
+                For Each field As clsMailmergeField In _MailmergeFieldNames
+                    If field.ApplyFieldToSerienmail Then
+                        AddRequiredMailMergeField(result, field.FieldName)
+                    End If
+                Next
+            End If
+        End If
+        Return result
+    End Function
+
+    Private Sub AddRequiredMailMergeField(Fields As List(Of String), FieldName As String)
+        If Not String.IsNullOrEmpty(FieldName) AndAlso Not Fields.Any(Function(f) String.Compare(f, FieldName, True) = 0) Then
+            Fields.Add(FieldName)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Merges the main document _doc into a new result document through clsMailmergeDocument: the
+    ''' required fields go into a hidden content control (at the end of the document or at the
+    ''' cursor), the chosen records are merged (at most 10 in the demo version), and the result
+    ''' gets the field list and the main document's page and section counts as document variables.
+    ''' A note goes to tboNotes2. Returns the result document, or Nothing when merging failed.
+    ''' </summary>
+    Private Function CreateMailMergeDocument(isRecordsToCombine As Boolean) As Word.Document
+        Dim result As Word.Document = Nothing
+        Dim message As String = Nothing
+
+        tslCounter.Text = Nothing
+
+        Try
+            _mmc = New clsMailmergeDocument(_doc)
+            With _mmc
+                .RequiredMailMergeFields = GetRequiredMailMergeFields()
+                If isRecordsToCombine Then
+                    .MailMergeFieldsForSerienmail = (From m In _MailmergeFieldNames Where m.ApplyFieldToSerienmail Select m.FieldName).ToList()
+                End If
+                .InsertContentControlAtEndOfDocument = rdbInsertParametersEndOfDocument.Checked
+                .IsAllRecords = rdbAllRecords.Checked
+                .IsCurrentRecord = rdbCurrentRecord.Checked
+                .FromRecord = CInt(tboFrom.Text)
+                .ToRecord = CInt(tboTo.Text)
+                If _IsDemoVersion Then
+                    .MaxFiles = 10
+                End If
+                .CountPagesMainDocument = _CountPages
+                .CountSectionsMainDocument = _CountSections
+                If .Prepare() Then
+                    If .CreateNewMailMergeDocument() Then
+                        .PrepareNewMailMergeDocument()
+                        result = .MailMergeDocument
+                        message = String.Format(_cMessageMailmergeDocumentCreated, result.Name)
+                    End If
+                Else
+                    message = .ErrorMessage
+                End If
+            End With
+        Catch ex As Exception
+            result = Nothing
+            message = ex.Message
+        End Try
+
+        tboNotes2.Text = message
+        tslCounter.Text = Nothing
+        Return result
+    End Function
+
+    ''' <summary>
+    ''' Creates the PDF files without merging, one per record of the main document itself, through
+    ''' clsPdfFile (_pdf, whose DocumentChecked event updates the counter). Settings and report are
+    ''' the same as in CreatePdfFilesFomMailmergeDocument.
+    ''' </summary>
+    Private Function CreatePdfFiles() As Boolean
+        Dim result As Boolean = True
+        Dim message As String = Nothing
+        Dim messages As List(Of MessageModel) = Nothing
+        Dim countFilesCreated As Integer
+        Dim countFilesSkipped As Integer
+        Dim countErrors As Integer
+        Dim countExcludedRecords As Integer
+        Dim countMissingValues As Integer
+        Dim messageNewFiles As String = My.Resources.frmCreatePdfStrings.cMessageNewFiles
+        Dim messageSkippedFiles As String = My.Resources.frmCreatePdfStrings.cMessageSkippedFiles
+        Dim messageErrors As String = My.Resources.frmCreatePdfStrings.cMessageErrors
+        Dim messageMissingValues As String = My.Resources.frmCreatePdfStrings.cMessageMissingValuesForPlaceholders
+        Dim messageExcludedRecords As String = My.Resources.frmCreatePdfStrings.cMessageExcludedRecords
+        Dim messageNewDocument As String = My.Resources.frmCreatePdfStrings.cMessageNewDocument
+
+        tslCounter.Text = Nothing
+        tboNotes2.Text = Nothing
+
+        Try
+            _pdf = New clsPdfFile(_doc)
+            With _pdf
+                .Directory = tboOrdner.Text
+                .Filename = clsFunctions.CheckExtension(tboDateiname.Text, _cExtensionPdf)
+                .OptionOverwrite = GetOptionOverwrite()
+                .PlaceholdersDirectory = _PlaceholdersDirectory
+                .PlaceholdersFilename = _PlaceholdersFilename
+                .ValuesSerienmail = _arrSerienmail
+                .WithSerienmail = Not rdbNoCreating.Checked
+                .IsCurrentRecord = rdbCurrentRecord.Checked
+                .RecordCount = _CountRecords
+                .ShowPdfFile = chkOpenPdfFiles.Checked
+                .OptionsPdfFile = _OptionsPdfFile
+                .FromRecord = CInt(tboFrom.Text)
+                .ToRecord = CInt(tboTo.Text)
+                .HasDocumentTableOfContents = _CountTablesOfContents > 0
+                If _IsDemoVersion Then
+                    .MaxFiles = 10
+                End If
+                .CreatePdfFiles()
+                messages = .Messages
+                _PdfFilesToOpen = .PdfFilesToOpen
+                If Not String.IsNullOrEmpty(.MessageBeforeCancel) Then
+                    message = .MessageBeforeCancel
+                End If
+            End With
+        Catch ex As Exception
+            result = False
+            message = ex.Message
+        End Try
+
+        If Not String.IsNullOrEmpty(message) Then
+            message &= Environment.NewLine
+        Else
+            message = String.Empty
+        End If
+
+        If _pdf IsNot Nothing Then
+            With _pdf
+                countFilesCreated = .CountFilesCreated
+                countFilesSkipped = .CountFilesSkipped
+                countErrors = .CountErrors
+                countExcludedRecords = .CountExcludedRecords
+                countMissingValues = .CountMissingValuesForPlaceholders
+                If messages Is Nothing Then
+                    messages = .Messages
+                End If
+            End With
+        End If
+
+        message = message & String.Format(messageNewFiles, countFilesCreated) & Environment.NewLine & String.Format(messageExcludedRecords, countExcludedRecords) & Environment.NewLine & String.Format(messageSkippedFiles, countFilesSkipped) & Environment.NewLine & String.Format(messageMissingValues, countMissingValues)
+        If countErrors > 0 Then
+            message = message & Environment.NewLine & String.Format(messageErrors, countErrors)
+        End If
+        If messages IsNot Nothing AndAlso messages.Count > 0 AndAlso CreateNewDocumentWithMessages(messages) Then
+            message = message & Environment.NewLine & messageNewDocument
+        End If
+        tboNotes2.Text = message
+        tslCounter.Text = Nothing
+        Return result
+    End Function
+
+    ''' <summary>
     ''' Closes the given document through clsMailmergeDocument and adds either a confirmation or
     ''' that object's error text to tboNotes2.
     ''' </summary>

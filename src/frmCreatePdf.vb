@@ -71,6 +71,45 @@ Partial Public Class frmCreatePdf
     Private WithEvents _mmc As clsMailmergeDocument
     Public Property IsDemoVersion As Boolean
 
+    ''' <summary>
+    ''' Page state of the wizard: the shown page, the number of pages (the panels in pnlContainer)
+    ''' and the name prefixes of the left-panel buttons (btn1 ...) and the page panels (pn1 ...).
+    ''' </summary>
+    Private _PageNumber As Integer
+    Private _PageCount As Integer
+    Private Const _cButton As String = "btn"
+    Private Const _cPn As String = "pn"
+
+    ''' <summary>
+    ''' Set by the page checks; btnNext_Click shows it when a check fails.
+    ''' </summary>
+    Private _ErrorMessage As String
+
+    Private Const _cDemoVersion As String = " - Demoversion (höchstens {0} PDF-Dateien)"
+    Private Const _cMessageCheckLicense As String = "Ihre Lizenz muss geprüft werden. Bitte öffnen Sie über die Schaltfläche ""Lizenz"" den Lizenzdialog und prüfen Sie Ihre E-Mail-Adresse."
+
+    Private Const _cMessageMissingFilename As String = "Bitte geben Sie einen Dateinamen für die PDF-Dateien an."
+    Private Const _cMessageInvalidDirectory As String = "Der Ordner ""{0}"" ist kein gültiger, vollständiger Pfad."
+    Private Const _cMessageInvalidFilename As String = "Der Dateiname ""{0}"" enthält unzulässige Zeichen."
+    Private Const _cMessageInvalidPlaceholder As String = "Die Platzhalter in ""{0}"" sind nicht richtig geschrieben. Ein Platzhalter steht in spitzen Klammern, z. B. <Name>."
+    Private Const _cMessageUnknownPlaceholder As String = "Der Platzhalter <{0}> ist kein Seriendruckfeld des Dokuments."
+    Private Const _cMessageSystemDateInDirectory As String = "Der Platzhalter <{0}> für das Systemdatum ist nur im Dateinamen möglich."
+    Private Const _cMessageNoFieldsSerienmail As String = "Bitte wählen Sie mindestens ein Feld für die Serienmail-Arbeitsmappe aus."
+    Private Const _cMessageMissingDirectoryWorkbook As String = "Bitte geben Sie einen Ordner für die Serienmail-Arbeitsmappe an."
+    Private Const _cMessageMissingFilenameWorkbook As String = "Bitte geben Sie einen Dateinamen für die Serienmail-Arbeitsmappe an."
+    Private Const _cMessageFromGreaterThanTo As String = "Die erste Datensatznummer darf nicht größer als die letzte sein."
+    Private Const _cMessageMailmergeDocumentCreated As String = "Das Seriendruckdokument ""{0}"" wurde erstellt."
+
+    ''' <summary>
+    ''' Facts of the main document read by GetMailmergeInfo (or, for a result document, by
+    ''' GetMailmergeInfoFromMailmergeDocument); the activated range bounds the range boxes.
+    ''' </summary>
+    Private _FirstActivatedRecordNumber As Integer
+    Private _LastActivatedRecordNumber As Integer
+    Private _DatasourceQueryString As String
+    Private _CountTablesOfContents As Integer
+    Private _CountSections As Integer
+
     Private Sub frmSerienbriefPdf_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim bFields As Boolean
 

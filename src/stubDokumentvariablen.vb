@@ -63,4 +63,13 @@ Partial Public Class DocumentVariableRepository
 
         Return bReturn
     End Function
+
+    ' Methode zum Schreiben einer Dokumentvariablen: vorhandene Variable ändern, sonst neu anlegen
+    Private Sub WriteVariable(ByVal VariableName As String, ByVal Value As String)
+        If ExistsDocumentVariable(VariableName) Then
+            Me._doc.Variables(VariableName).Value = Value
+        Else
+            Me._doc.Variables.Add(VariableName, Value)
+        End If
+    End Sub
 End Class
