@@ -11,14 +11,10 @@ Namespace Microsoft.Office.Core
     End Interface
 
     Public Interface IRibbonUI
-        Sub Invalidate()
-        Sub InvalidateControl(ControlID As String)
-        Sub ActivateTab(ControlID As String)
     End Interface
 
     Public Interface IRibbonControl
         ReadOnly Property Id As String
-        ReadOnly Property Context As Object
         ReadOnly Property Tag As String
     End Interface
 
