@@ -48,18 +48,22 @@ Public Module AddInHost
         Return CType(addIn.CreateRibbonExtensibilityObject(), Ribbon)
     End Function
 
+    Private ReadOnly _Driven As New List(Of Type)
+
     ''' <summary>
-    ''' Runs Open (a ribbon callback that shows a modal dialog of type T); once the dialog shows,
-    ''' Drive acts on it and the dialog is closed. Any other window that opens meanwhile (a message
-    ''' box) is closed and makes the test fail with its text.
+    ''' Runs Open (a callback that shows a modal dialog of type T); once the dialog shows, Drive
+    ''' acts on it and the dialog is closed. Any other modal window that opens meanwhile (a message
+    ''' box) is closed and makes the test fail with its text. Calls may nest for a dialog that the
+    ''' driven dialog opens.
     ''' </summary>
     Public Sub WithDialog(Of T As Form)(Open As Action, Drive As Action(Of T))
         Dim failure As Exception = Nothing
         Dim done As Boolean
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick, Sub()
+                                   If _Driven.Last() IsNot GetType(T) Then Return
                                    For Each other As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                       If Not TypeOf other Is T AndAlso other.Modal Then
+                                       If other.Modal AndAlso Not _Driven.Contains(other.GetType()) Then
                                            failure = If(failure, New Exception("Unerwartetes Fenster: " & other.Text & " " & String.Join(" ", other.Controls.Cast(Of Control).Select(Function(c) c.Text))))
                                            other.Close()
                                        End If
@@ -75,11 +79,13 @@ Public Module AddInHost
                                        dialog.Close()
                                    End If
                                End Sub
+        _Driven.Add(GetType(T))
         timer.Start()
         Try
             Open()
         Finally
             timer.Dispose()
+            _Driven.RemoveAt(_Driven.Count - 1)
         End Try
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
         Assert.True(done, "Der Dialog " & GetType(T).Name & " wurde nicht gezeigt.")
@@ -92,6 +98,11 @@ Public Module AddInHost
         Next
         frm.btnCreate.PerformClick()
     End Sub
+
+    ''' <summary>A control of a form by its name, for controls the form keeps private.</summary>
+    Public Function Find(Of T As Control)(Parent As Form, Name As String) As T
+        Return CType(Parent.Controls.Find(Name, True).Single(), T)
+    End Function
 
     Public Function PdfText(PdfFile As String) As String
         Return File.ReadAllText(PdfFile, Encoding.GetEncoding(28591))
