@@ -233,8 +233,9 @@ Partial Public Class frmCreatePdf
                 .IsCurrentRecord = rdbCurrentRecord.Checked
                 .ShowPdfFile = chkOpenPdfFiles.Checked
                 .OptionsPdfFile = _OptionsPdfFile
-                .FromRecord = CInt(tboFrom.Text)
-                .ToRecord = CInt(tboTo.Text)
+                ' A result document merged just now holds only the chosen records, as sections 1, 2, ...
+                .FromRecord = If(_IsMailmergeResultDocument, CInt(tboFrom.Text), 1)
+                .ToRecord = If(_IsMailmergeResultDocument, CInt(tboTo.Text), MailMergeDocument.Sections.Count)
                 ' MaxFiles is set only for the demo version; otherwise it stays at whatever
                 ' clsMailmergeDocument holds.
                 If _IsDemoVersion Then

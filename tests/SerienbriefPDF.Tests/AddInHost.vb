@@ -49,6 +49,23 @@ Public Module AddInHost
     End Function
 
     Private ReadOnly _Driven As New List(Of Type)
+    Private _MessageExpected As Boolean
+    Private _MessageShown As Boolean
+
+    ''' <summary>
+    ''' Clicks a button of a driven dialog; a message box it shows is closed and reported by the
+    ''' result instead of failing the test.
+    ''' </summary>
+    Public Function ClickShowsMessage(Button As Button) As Boolean
+        _MessageExpected = True
+        _MessageShown = False
+        Try
+            Button.PerformClick()
+        Finally
+            _MessageExpected = False
+        End Try
+        Return _MessageShown
+    End Function
 
     ''' <summary>
     ''' Runs Open (a callback that shows a modal dialog of type T); once the dialog shows, Drive
@@ -64,19 +81,23 @@ Public Module AddInHost
                                    If _Driven.Last() IsNot GetType(T) Then Return
                                    For Each other As Form In Application.OpenForms.Cast(Of Form).ToList()
                                        If other.Modal AndAlso Not _Driven.Contains(other.GetType()) Then
-                                           failure = If(failure, New Exception("Unerwartetes Fenster: " & other.Text & " " & String.Join(" ", other.Controls.Cast(Of Control).Select(Function(c) c.Text))))
+                                           _MessageShown = True
+                                           If Not _MessageExpected Then failure = If(failure, New Exception("Unerwartetes Fenster: " & other.Text & " " & String.Join(" ", other.Controls.Cast(Of Control).Select(Function(c) c.Text))))
                                            other.Close()
                                        End If
                                    Next
                                    Dim dialog As T = Application.OpenForms.OfType(Of T).FirstOrDefault()
                                    If Not done AndAlso dialog IsNot Nothing AndAlso dialog.Visible Then
                                        done = True
-                                       Try
-                                           Drive(dialog)
-                                       Catch ex As Exception
-                                           failure = If(failure, ex)
-                                       End Try
-                                       dialog.Close()
+                                       ' Drives after this tick returns, so later ticks can close a message box.
+                                       dialog.BeginInvoke(Sub()
+                                                              Try
+                                                                  Drive(dialog)
+                                                              Catch ex As Exception
+                                                                  failure = If(failure, ex)
+                                                              End Try
+                                                              dialog.Close()
+                                                          End Sub)
                                    End If
                                End Sub
         _Driven.Add(GetType(T))
