@@ -19,31 +19,7 @@ Namespace Microsoft.Office.Core
     End Interface
 
     Public Enum MsoShapeType
-        msoShapeTypeMixed = -2
-        msoAutoShape = 1
-        msoCallout = 2
-        msoChart = 3
-        msoComment = 4
-        msoFreeform = 5
-        msoGroup = 6
-        msoEmbeddedOLEObject = 7
-        msoFormControl = 8
-        msoLine = 9
-        msoLinkedOLEObject = 10
-        msoLinkedPicture = 11
-        msoOLEControlObject = 12
-        msoPicture = 13
-        msoPlaceholder = 14
-        msoTextEffect = 15
-        msoMedia = 16
         msoTextBox = 17
-        msoScriptAnchor = 18
-        msoTable = 19
-        msoCanvas = 20
-        msoDiagram = 21
-        msoInk = 22
-        msoInkComment = 23
-        msoSmartArt = 24
     End Enum
 
     ''' <summary>
@@ -54,10 +30,6 @@ Namespace Microsoft.Office.Core
         Private ReadOnly _items As New List(Of CustomXMLPart)
 
         Friend Sub New()
-        End Sub
-
-        Friend Sub New(items As IEnumerable(Of CustomXMLPart))
-            _items.AddRange(items)
         End Sub
 
         Friend Sub Remove(part As CustomXMLPart)
@@ -86,14 +58,6 @@ Namespace Microsoft.Office.Core
             If Not String.IsNullOrEmpty(XML) Then part.LoadXML(XML)
             _items.Add(part)
             Return part
-        End Function
-
-        Public Function SelectByID(Id As String) As CustomXMLPart
-            Return _items.FirstOrDefault(Function(p) p.Id = Id)
-        End Function
-
-        Public Function SelectByNamespace(NamespaceURI As String) As CustomXMLParts
-            Return New CustomXMLParts(_items.Where(Function(p) p.NamespaceURI = NamespaceURI))
         End Function
 
         Public Function GetEnumerator() As IEnumerator(Of CustomXMLPart) Implements IEnumerable(Of CustomXMLPart).GetEnumerator
@@ -140,22 +104,9 @@ Namespace Microsoft.Office.Core
             End Get
         End Property
 
-        Public ReadOnly Property XML As String
-            Get
-                Return _xml.OuterXml
-            End Get
-        End Property
-
         Public ReadOnly Property NamespaceManager As CustomXMLPrefixMappings
             Get
                 Return _prefixes
-            End Get
-        End Property
-
-        Public ReadOnly Property DocumentElement As CustomXMLNode
-            Get
-                If _xml.DocumentElement Is Nothing Then Return Nothing
-                Return New CustomXMLNode(Me, _xml.DocumentElement)
             End Get
         End Property
 
@@ -179,14 +130,6 @@ Namespace Microsoft.Office.Core
             Dim node As XmlNode = _xml.SelectSingleNode(XPath, _prefixes.Manager(_xml))
             If node Is Nothing Then Return Nothing
             Return New CustomXMLNode(Me, node)
-        End Function
-
-        Public Function SelectNodes(XPath As String) As CustomXMLNodes
-            Dim list As New List(Of CustomXMLNode)
-            For Each node As XmlNode In _xml.SelectNodes(XPath, _prefixes.Manager(_xml))
-                list.Add(New CustomXMLNode(Me, node))
-            Next
-            Return New CustomXMLNodes(list)
         End Function
 
         Public Sub Delete()
@@ -227,13 +170,6 @@ Namespace Microsoft.Office.Core
             Next
             Return Nothing
         End Function
-
-        Public Function LookupNamespace(Prefix As String) As String
-            For Each pair As KeyValuePair(Of String, String) In _map
-                If pair.Key = Prefix Then Return pair.Value
-            Next
-            Return Nothing
-        End Function
     End Class
 
     Public Class CustomXMLNode
@@ -244,12 +180,6 @@ Namespace Microsoft.Office.Core
             _part = part
             _node = node
         End Sub
-
-        Public ReadOnly Property BaseName As String
-            Get
-                Return _node.LocalName
-            End Get
-        End Property
 
         Public ReadOnly Property NamespaceURI As String
             Get
@@ -266,45 +196,10 @@ Namespace Microsoft.Office.Core
             End Set
         End Property
 
-        Public ReadOnly Property XML As String
-            Get
-                Return _node.OuterXml
-            End Get
-        End Property
-
         Public Function SelectSingleNode(XPath As String) As CustomXMLNode
             Dim node As XmlNode = _node.SelectSingleNode(XPath, _part.NamespaceManager.Manager(_node.OwnerDocument))
             If node Is Nothing Then Return Nothing
             Return New CustomXMLNode(_part, node)
-        End Function
-    End Class
-
-    Public Class CustomXMLNodes
-        Implements IEnumerable(Of CustomXMLNode)
-        Private ReadOnly _items As List(Of CustomXMLNode)
-
-        Friend Sub New(items As List(Of CustomXMLNode))
-            _items = items
-        End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _items.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(Index As Integer) As CustomXMLNode
-            Get
-                Return _items(Index - 1)
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator(Of CustomXMLNode) Implements IEnumerable(Of CustomXMLNode).GetEnumerator
-            Return _items.GetEnumerator()
-        End Function
-
-        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _items.GetEnumerator()
         End Function
     End Class
 

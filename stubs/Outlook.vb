@@ -21,8 +21,6 @@ Namespace Microsoft.Office.Interop.Outlook
     End Enum
 
     Public Enum OlSaveAsType
-        olTXT = 0
-        olMSG = 3
         olHTML = 5
     End Enum
 
@@ -54,13 +52,6 @@ Namespace Microsoft.Office.Interop.Outlook
                 Return _session
             End Get
         End Property
-
-        Public Function GetNamespace(Type As String) As [NameSpace]
-            If Not String.Equals(Type, "MAPI", StringComparison.OrdinalIgnoreCase) Then
-                Throw New COMException("The namespace '" & Type & "' is not supported.")
-            End If
-            Return _session
-        End Function
 
         Public Function CreateItem(ItemType As OlItemType) As Object
             If ItemType <> OlItemType.olMailItem Then
@@ -146,13 +137,6 @@ Namespace Microsoft.Office.Interop.Outlook
         Public ReadOnly Property DisplayName As String
             Get
                 Return _address
-            End Get
-        End Property
-
-        ''' <summary>The stand-in's account is of no known server kind.</summary>
-        Public ReadOnly Property AccountType As OlAccountType
-            Get
-                Return OlAccountType.olOtherAccount
             End Get
         End Property
 

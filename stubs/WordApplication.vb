@@ -67,7 +67,6 @@ Namespace Microsoft.Office.Interop.Word
         End Property
 
         Public Property Visible As Boolean = True
-        Public Property ScreenUpdating As Boolean = True
 
         Friend Sub SetActiveDocument(doc As Document)
             If Not _documents.Contains(doc) Then _documents.Add(doc)
@@ -181,12 +180,6 @@ Namespace Microsoft.Office.Interop.Word
             _doc = doc
         End Sub
 
-        Public ReadOnly Property Document As Document
-            Get
-                Return _doc
-            End Get
-        End Property
-
         Public ReadOnly Property Range As Range
             Get
                 Return _doc._selection.Duplicate()
@@ -227,12 +220,6 @@ Namespace Microsoft.Office.Interop.Word
         Public Sub Collapse(Optional Direction As Object = Nothing)
             _doc._selection.Collapse(Direction)
         End Sub
-
-        ''' <summary>Types the text in place of the selection and leaves the cursor after it.</summary>
-        Public Sub TypeText(Text As String)
-            _doc._selection.Text = Text
-            _doc._selection.Collapse(WdCollapseDirection.wdCollapseEnd)
-        End Sub
     End Class
 
     Public Class Template
@@ -253,12 +240,6 @@ Namespace Microsoft.Office.Interop.Word
                 Return System.IO.Path.GetFileName(_fullName)
             End Get
         End Property
-
-        Public ReadOnly Property Path As String
-            Get
-                Return System.IO.Path.GetDirectoryName(_fullName)
-            End Get
-        End Property
     End Class
 
     ''' <summary>
@@ -270,12 +251,6 @@ Namespace Microsoft.Office.Interop.Word
         Friend Sub New(doc As Document)
             _doc = doc
         End Sub
-
-        Public ReadOnly Property Document As Document
-            Get
-                Return _doc
-            End Get
-        End Property
 
         Public ReadOnly Property Panes As Panes
             Get

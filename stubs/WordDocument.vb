@@ -77,7 +77,6 @@ Namespace Microsoft.Office.Interop.Word
         Friend Bold As Integer?
         Friend Hidden As Integer?
         Friend FontName As String
-        Friend FontSize As Single?
     End Class
 
     Public Class Document
@@ -104,21 +103,20 @@ Namespace Microsoft.Office.Interop.Word
         Private _window As Window
         Private ReadOnly _headersFooters As New Dictionary(Of String, HeaderFooter)
         Friend _selection As Range
-        Private _saved As Boolean = True
 
         Friend Sub New(app As Application, name As String, fullName As String)
             _app = app
             _name = name
             _fullName = fullName
             _mailMerge = New MailMerge(Me)
-            _variables = New Variables(Me)
-            _styles = New Styles(Me)
+            _variables = New Variables()
+            _styles = New Styles()
             _customXmlParts = New CustomXMLParts()
             _selection = New Range(Me, 0, 0)
         End Sub
 
         ''' <summary>
-        ''' A story of its own (header, footer, field code): text and fields only.
+        ''' A story of its own (header, footer): text and fields only.
         ''' </summary>
         Friend Sub New(app As Application, storyText As String)
             Me.New(app, String.Empty, String.Empty)
@@ -180,29 +178,10 @@ Namespace Microsoft.Office.Interop.Word
             End Get
         End Property
 
-        ''' <summary>The folder of the file, empty for a document never saved.</summary>
-        Public ReadOnly Property Path As String
-            Get
-                If System.IO.Path.IsPathRooted(_fullName) Then
-                    Return System.IO.Path.GetDirectoryName(_fullName)
-                End If
-                Return String.Empty
-            End Get
-        End Property
-
         Public ReadOnly Property Type As WdDocumentType
             Get
                 Return _type
             End Get
-        End Property
-
-        Public Property Saved As Boolean
-            Get
-                Return _saved
-            End Get
-            Set(value As Boolean)
-                _saved = value
-            End Set
         End Property
 
         Public ReadOnly Property Content As Range
@@ -254,14 +233,6 @@ Namespace Microsoft.Office.Interop.Word
             Dim list As New List(Of TextSpan)
             For Each sp As TextSpan In ContentControlSpans(0, _text.Length)
                 If String.Equals(CType(sp.Item, ContentControl).Tag, Tag, StringComparison.Ordinal) Then list.Add(sp)
-            Next
-            Return New ContentControls(Me, list)
-        End Function
-
-        Public Function SelectContentControlsByTitle(Title As String) As ContentControls
-            Dim list As New List(Of TextSpan)
-            For Each sp As TextSpan In ContentControlSpans(0, _text.Length)
-                If String.Equals(CType(sp.Item, ContentControl).Title, Title, StringComparison.Ordinal) Then list.Add(sp)
             Next
             Return New ContentControls(Me, list)
         End Function
@@ -345,7 +316,6 @@ Namespace Microsoft.Office.Interop.Word
             End If
             Dim text As String = VisibleText(0, _text.Length - 1).Replace(CStr(CharPara), Environment.NewLine)
             System.IO.File.WriteAllText(_fullName, text, New UTF8Encoding(False))
-            _saved = True
         End Sub
 
         Public Sub Close(Optional SaveChanges As Object = Nothing, Optional OriginalFormat As Object = Nothing, Optional RouteDocument As Object = Nothing)
@@ -407,7 +377,7 @@ Namespace Microsoft.Office.Interop.Word
             Dim key As String = If(isHeader, "H", "F") & CInt(index).ToString()
             Dim hf As HeaderFooter = Nothing
             If Not _headersFooters.TryGetValue(key, hf) Then
-                hf = New HeaderFooter(New Document(_app, String.Empty), index, isHeader)
+                hf = New HeaderFooter(New Document(_app, String.Empty))
                 _headersFooters.Add(key, hf)
             End If
             Return hf
@@ -458,7 +428,6 @@ Namespace Microsoft.Office.Interop.Word
                     End If
                 End If
             Next
-            _saved = False
             Return s
         End Function
 
@@ -486,7 +455,6 @@ Namespace Microsoft.Office.Interop.Word
 
         Friend Sub AddSpan(sp As TextSpan)
             _spans.Add(sp)
-            _saved = False
         End Sub
 
         ''' <summary>
@@ -501,13 +469,6 @@ Namespace Microsoft.Office.Interop.Word
             Next
             list.Add(New Integer() {start, _text.Length})
             Return list
-        End Function
-
-        Friend Function IsSectionBreak(pos As Integer) As Boolean
-            For Each sp As TextSpan In _spans
-                If sp.Kind = SpanKind.SectionBreak AndAlso sp.Start = pos Then Return True
-            Next
-            Return False
         End Function
 
         ''' <summary>
@@ -632,7 +593,7 @@ Namespace Microsoft.Office.Interop.Word
         End Function
 
         Friend Sub CopyStylesFrom(source As Document)
-            _styles = source._styles.CloneFor(Me)
+            _styles = source._styles.CloneFor()
         End Sub
 
         Friend Sub SetText(text As String)
@@ -673,12 +634,6 @@ Namespace Microsoft.Office.Interop.Word
         Public ReadOnly Property Document As Document
             Get
                 Return _doc
-            End Get
-        End Property
-
-        Public ReadOnly Property Application As Application
-            Get
-                Return _doc.Application
             End Get
         End Property
 
@@ -737,40 +692,8 @@ Namespace Microsoft.Office.Interop.Word
             SetBounds(Math.Min(oldStart, p), p + Text.Length)
         End Sub
 
-        ''' <summary>
-        ''' Adds the text at the start; the range grows to hold it.
-        ''' </summary>
-        Public Sub InsertBefore(Text As String)
-            Text = Document.NormalizeText(Text)
-            Dim oldEnd As Integer = _span.End
-            Dim p As Integer = _doc.Edit(_span.Start, _span.Start, Text, Me)
-            SetBounds(p, Math.Max(oldEnd, p) + Text.Length)
-        End Sub
-
         Public Sub InsertParagraphAfter()
             InsertAfter(CStr(Document.CharPara))
-        End Sub
-
-        Public Sub InsertParagraphBefore()
-            InsertBefore(CStr(Document.CharPara))
-        End Sub
-
-        ''' <summary>
-        ''' Replaces the range by a break: a page or section break is Chr(12), a line break Chr(11).
-        ''' </summary>
-        Public Sub InsertBreak(Optional Type As Object = Nothing)
-            Dim kind As WdBreakType = If(Type Is Nothing, WdBreakType.wdPageBreak, CType(CInt(Type), WdBreakType))
-            Dim ch As Char = If(kind = WdBreakType.wdLineBreak, Document.CharLineBreak, Document.CharBreak)
-            Dim s As Integer = _doc.Edit(_span.Start, _span.End, CStr(ch), Me)
-            Select Case kind
-                Case WdBreakType.wdSectionBreakNextPage, WdBreakType.wdSectionBreakContinuous, WdBreakType.wdSectionBreakEvenPage, WdBreakType.wdSectionBreakOddPage
-                    Dim start As WdSectionStart = WdSectionStart.wdSectionNewPage
-                    If kind = WdBreakType.wdSectionBreakContinuous Then start = WdSectionStart.wdSectionContinuous
-                    If kind = WdBreakType.wdSectionBreakEvenPage Then start = WdSectionStart.wdSectionEvenPage
-                    If kind = WdBreakType.wdSectionBreakOddPage Then start = WdSectionStart.wdSectionOddPage
-                    _doc.AddSpan(New TextSpan With {.Start = s, .End = s + 1, .Kind = SpanKind.SectionBreak, .Item = start})
-            End Select
-            SetBounds(s + 1, s + 1)
         End Sub
 
         ''' <summary>
@@ -782,10 +705,6 @@ Namespace Microsoft.Office.Interop.Word
             SetBounds(s, s)
             Return before - _doc._text.Length
         End Function
-
-        Public Sub [Select]()
-            _doc._selection.SetRange(_span.Start, _span.End)
-        End Sub
 
         Public Property Bold As Integer
             Get
@@ -940,20 +859,6 @@ Namespace Microsoft.Office.Interop.Word
                 End If
             End Set
         End Property
-
-        Public Property Size As Single
-            Get
-                If _style IsNot Nothing AndAlso _style._fontSize.HasValue Then Return _style._fontSize.Value
-                Return WordPdf.FontSize
-            End Get
-            Set(value As Single)
-                If _style IsNot Nothing Then
-                    _style._fontSize = value
-                Else
-                    _range.Document.ApplyFormat(_range.Start, _range.End, New FormatRun With {.FontSize = value})
-                End If
-            End Set
-        End Property
     End Class
 
 #Region "Paragraphs and sections"
@@ -973,7 +878,6 @@ Namespace Microsoft.Office.Interop.Word
     End Class
 
     Public Class Paragraphs
-        Implements IEnumerable(Of Paragraph)
         Private ReadOnly _items As New List(Of Paragraph)
 
         Friend Sub New(doc As Document, s As Integer, e As Integer)
@@ -993,26 +897,6 @@ Namespace Microsoft.Office.Interop.Word
                 Return _items(Index - 1)
             End Get
         End Property
-
-        Public ReadOnly Property First As Paragraph
-            Get
-                Return _items(0)
-            End Get
-        End Property
-
-        Public ReadOnly Property Last As Paragraph
-            Get
-                Return _items(_items.Count - 1)
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator(Of Paragraph) Implements IEnumerable(Of Paragraph).GetEnumerator
-            Return _items.GetEnumerator()
-        End Function
-
-        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _items.GetEnumerator()
-        End Function
     End Class
 
     ''' <summary>
@@ -1021,19 +905,11 @@ Namespace Microsoft.Office.Interop.Word
     Public Class Section
         Private ReadOnly _doc As Document
         Private ReadOnly _range As Range
-        Private ReadOnly _index As Integer
 
-        Friend Sub New(doc As Document, index As Integer, start As Integer, [end] As Integer)
+        Friend Sub New(doc As Document, start As Integer, [end] As Integer)
             _doc = doc
-            _index = index
             _range = New Range(doc, start, [end])
         End Sub
-
-        Public ReadOnly Property Index As Integer
-            Get
-                Return _index
-            End Get
-        End Property
 
         Public ReadOnly Property Range As Range
             Get
@@ -1059,10 +935,8 @@ Namespace Microsoft.Office.Interop.Word
         Private ReadOnly _items As New List(Of Section)
 
         Friend Sub New(doc As Document, s As Integer, e As Integer)
-            Dim i As Integer = 0
             For Each b As Integer() In doc.SectionBounds()
-                i += 1
-                If b(1) > s AndAlso (b(0) < e OrElse (s = e AndAlso b(0) <= s)) Then _items.Add(New Section(doc, i, b(0), b(1)))
+                If b(1) > s AndAlso (b(0) < e OrElse (s = e AndAlso b(0) <= s)) Then _items.Add(New Section(doc, b(0), b(1)))
             Next
         End Sub
 
@@ -1075,18 +949,6 @@ Namespace Microsoft.Office.Interop.Word
         Default Public ReadOnly Property Item(Index As Integer) As Section
             Get
                 Return _items(Index - 1)
-            End Get
-        End Property
-
-        Public ReadOnly Property First As Section
-            Get
-                Return _items(0)
-            End Get
-        End Property
-
-        Public ReadOnly Property Last As Section
-            Get
-                Return _items(_items.Count - 1)
             End Get
         End Property
 
@@ -1104,36 +966,14 @@ Namespace Microsoft.Office.Interop.Word
     ''' </summary>
     Public Class HeaderFooter
         Private ReadOnly _story As Document
-        Private ReadOnly _index As WdHeaderFooterIndex
-        Private ReadOnly _isHeader As Boolean
 
-        Friend Sub New(story As Document, index As WdHeaderFooterIndex, isHeader As Boolean)
+        Friend Sub New(story As Document)
             _story = story
-            _index = index
-            _isHeader = isHeader
         End Sub
 
         Public ReadOnly Property Range As Range
             Get
                 Return _story.Content
-            End Get
-        End Property
-
-        Public ReadOnly Property Index As WdHeaderFooterIndex
-            Get
-                Return _index
-            End Get
-        End Property
-
-        Public ReadOnly Property IsHeader As Boolean
-            Get
-                Return _isHeader
-            End Get
-        End Property
-
-        Public ReadOnly Property Exists As Boolean
-            Get
-                Return True
             End Get
         End Property
     End Class
@@ -1200,33 +1040,9 @@ Namespace Microsoft.Office.Interop.Word
             End Get
         End Property
 
-        ''' <summary>The field code, in a story of its own.</summary>
-        Public ReadOnly Property Code As Range
-            Get
-                Dim story As New Document(_doc.Application, _code)
-                Return New Range(story, 0, _code.Length)
-            End Get
-        End Property
-
-        Public ReadOnly Property Result As Range
-            Get
-                Return New Range(_doc, _span.Start, _span.End)
-            End Get
-        End Property
-
         Public Sub Delete()
             If Not _span.Deleted Then _doc.Edit(_span.Start, _span.End, String.Empty)
         End Sub
-
-        ''' <summary>Turns the field into its result text.</summary>
-        Public Sub Unlink()
-            _doc._spans.Remove(_span)
-            _span.Deleted = True
-        End Sub
-
-        Public Function Update() As Boolean
-            Return True
-        End Function
     End Class
 
     Public Class Fields
@@ -1294,16 +1110,6 @@ Namespace Microsoft.Office.Interop.Word
             Return f
         End Function
 
-        Public Function Update() As Integer
-            Return 0
-        End Function
-
-        Public Sub Unlink()
-            For Each f As Field In _items
-                f.Unlink()
-            Next
-        End Sub
-
         Public Function GetEnumerator() As IEnumerator(Of Field) Implements IEnumerable(Of Field).GetEnumerator
             Return _items.GetEnumerator()
         End Function
@@ -1336,8 +1142,7 @@ Namespace Microsoft.Office.Interop.Word
         End Sub
 
         Friend Function CopyFor(doc As Document, span As TextSpan) As ContentControl
-            Return New ContentControl(doc, span, Type) With {.Tag = Tag, .Title = Title, .LockContentControl = LockContentControl,
-                .LockContents = LockContents, .Temporary = Temporary, .Appearance = Appearance}
+            Return New ContentControl(doc, span, Type) With {.Tag = Tag, .Title = Title}
         End Function
 
         Public ReadOnly Property ID As String
@@ -1349,21 +1154,11 @@ Namespace Microsoft.Office.Interop.Word
         Public Property Tag As String = String.Empty
         Public Property Title As String = String.Empty
         Public Property Type As WdContentControlType
-        Public Property LockContentControl As Boolean
-        Public Property LockContents As Boolean
-        Public Property Temporary As Boolean
-        Public Property Appearance As WdContentControlAppearance = WdContentControlAppearance.wdContentControlBoundingBox
 
         Public ReadOnly Property Range As Range
             Get
                 If _span.Deleted Then Throw New InvalidOperationException("The content control has been deleted.")
                 Return New Range(_doc, _span.Start + 1, _span.End - 1)
-            End Get
-        End Property
-
-        Public ReadOnly Property ShowingPlaceholderText As Boolean
-            Get
-                Return _span.End - _span.Start <= 2
             End Get
         End Property
 
@@ -1458,12 +1253,6 @@ Namespace Microsoft.Office.Interop.Word
         Public ReadOnly Property Name As String
         Public Property Value As String
 
-        Public ReadOnly Property Index As Integer
-            Get
-                Return _owner.Sorted().IndexOf(Me) + 1
-            End Get
-        End Property
-
         Public Sub Delete()
             _owner.Remove(Me)
         End Sub
@@ -1474,11 +1263,9 @@ Namespace Microsoft.Office.Interop.Word
     ''' </summary>
     Public Class Variables
         Implements IEnumerable(Of Variable)
-        Private ReadOnly _doc As Document
         Private ReadOnly _items As New List(Of Variable)
 
-        Friend Sub New(doc As Document)
-            _doc = doc
+        Friend Sub New()
         End Sub
 
         Friend Function Sorted() As List(Of Variable)
@@ -1487,7 +1274,6 @@ Namespace Microsoft.Office.Interop.Word
 
         Friend Sub Remove(v As Variable)
             _items.Remove(v)
-            _doc.Saved = False
         End Sub
 
         Public ReadOnly Property Count As Integer
@@ -1514,7 +1300,6 @@ Namespace Microsoft.Office.Interop.Word
             End If
             Dim v As New Variable(Me, Name, If(Value Is Nothing, String.Empty, CStr(Value)))
             _items.Add(v)
-            _doc.Saved = False
             Return v
         End Function
 
@@ -1536,7 +1321,6 @@ Namespace Microsoft.Office.Interop.Word
         Friend _hidden As Integer?
         Friend _bold As Integer?
         Friend _fontName As String
-        Friend _fontSize As Single?
 
         Friend Sub New(owner As Styles, name As String, type As WdStyleType, builtIn As Boolean)
             _owner = owner
@@ -1548,8 +1332,8 @@ Namespace Microsoft.Office.Interop.Word
 
         Friend Function CloneFor(owner As Styles) As Style
             Return New Style(owner, NameLocal, Type, BuiltIn) With {._hidden = _hidden, ._bold = _bold, ._fontName = _fontName,
-                ._fontSize = _fontSize, .AutomaticallyUpdate = AutomaticallyUpdate,
-                .NoSpaceBetweenParagraphsOfSameStyle = NoSpaceBetweenParagraphsOfSameStyle, .BaseStyle = BaseStyle}
+                .AutomaticallyUpdate = AutomaticallyUpdate,
+                .NoSpaceBetweenParagraphsOfSameStyle = NoSpaceBetweenParagraphsOfSameStyle}
         End Function
 
         Public Property NameLocal As String
@@ -1557,7 +1341,6 @@ Namespace Microsoft.Office.Interop.Word
         Public ReadOnly Property BuiltIn As Boolean
         Public Property AutomaticallyUpdate As Boolean
         Public Property NoSpaceBetweenParagraphsOfSameStyle As Boolean
-        Public Property BaseStyle As Object = String.Empty
         Public ReadOnly Property ParagraphFormat As ParagraphFormat
 
         Public ReadOnly Property Font As Font
@@ -1595,24 +1378,21 @@ Namespace Microsoft.Office.Interop.Word
     ''' </summary>
     Public Class Styles
         Implements IEnumerable(Of Style)
-        Private ReadOnly _doc As Document
         Private ReadOnly _items As New List(Of Style)
 
-        Friend Sub New(doc As Document)
-            _doc = doc
+        Friend Sub New()
             _items.Add(New Style(Me, "Normal", WdStyleType.wdStyleTypeParagraph, True))
             _items.Add(New Style(Me, "Default Paragraph Font", WdStyleType.wdStyleTypeCharacter, True))
         End Sub
 
-        Private Sub New(doc As Document, source As Styles)
-            _doc = doc
+        Private Sub New(source As Styles)
             For Each st As Style In source._items
                 _items.Add(st.CloneFor(Me))
             Next
         End Sub
 
-        Friend Function CloneFor(doc As Document) As Styles
-            Return New Styles(doc, Me)
+        Friend Function CloneFor() As Styles
+            Return New Styles(Me)
         End Function
 
         Friend Function Find(name As String) As Style
@@ -1647,7 +1427,6 @@ Namespace Microsoft.Office.Interop.Word
             If Find(Name) IsNot Nothing Then Throw New ArgumentException("The style " & Name & " exists already.")
             Dim st As New Style(Me, Name, If(Type Is Nothing, WdStyleType.wdStyleTypeParagraph, CType(CInt(Type), WdStyleType)), False)
             _items.Add(st)
-            _doc.Saved = False
             Return st
         End Function
 
@@ -1699,7 +1478,7 @@ Namespace Microsoft.Office.Interop.Word
         End Property
 
         Public Function Cell(Row As Integer, Column As Integer) As Cell
-            Return New Cell(_doc, _cells(Row - 1)(Column - 1), Row, Column)
+            Return New Cell(_doc, _cells(Row - 1)(Column - 1))
         End Function
 
         Public ReadOnly Property Rows As Rows
@@ -1719,15 +1498,10 @@ Namespace Microsoft.Office.Interop.Word
         Private ReadOnly _doc As Document
         Private ReadOnly _span As TextSpan
 
-        Friend Sub New(doc As Document, span As TextSpan, row As Integer, column As Integer)
+        Friend Sub New(doc As Document, span As TextSpan)
             _doc = doc
             _span = span
-            RowIndex = row
-            ColumnIndex = column
         End Sub
-
-        Public ReadOnly Property RowIndex As Integer
-        Public ReadOnly Property ColumnIndex As Integer
 
         ''' <summary>The cell's text without its end mark.</summary>
         Public ReadOnly Property Range As Range
@@ -1741,13 +1515,10 @@ Namespace Microsoft.Office.Interop.Word
         Private ReadOnly _doc As Document
         Private ReadOnly _span As TextSpan
 
-        Friend Sub New(doc As Document, span As TextSpan, index As Integer)
+        Friend Sub New(doc As Document, span As TextSpan)
             _doc = doc
             _span = span
-            Me.Index = index
         End Sub
-
-        Public ReadOnly Property Index As Integer
 
         Public ReadOnly Property Range As Range
             Get
@@ -1757,12 +1528,11 @@ Namespace Microsoft.Office.Interop.Word
     End Class
 
     Public Class Rows
-        Implements IEnumerable(Of Row)
         Private ReadOnly _items As New List(Of Row)
 
         Friend Sub New(doc As Document, table As Table)
             For i As Integer = 0 To table._rows.Count - 1
-                _items.Add(New Row(doc, table._rows(i), i + 1))
+                _items.Add(New Row(doc, table._rows(i)))
             Next
         End Sub
 
@@ -1777,14 +1547,6 @@ Namespace Microsoft.Office.Interop.Word
                 Return _items(Index - 1)
             End Get
         End Property
-
-        Public Function GetEnumerator() As IEnumerator(Of Row) Implements IEnumerable(Of Row).GetEnumerator
-            Return _items.GetEnumerator()
-        End Function
-
-        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _items.GetEnumerator()
-        End Function
     End Class
 
     Public Class Columns
@@ -1796,7 +1558,6 @@ Namespace Microsoft.Office.Interop.Word
     End Class
 
     Public Class Tables
-        Implements IEnumerable(Of Table)
         Private ReadOnly _doc As Document
         Private ReadOnly _items As New List(Of Table)
 
@@ -1854,14 +1615,6 @@ Namespace Microsoft.Office.Interop.Word
             _doc.AddSpan(tableSpan)
             Return t
         End Function
-
-        Public Function GetEnumerator() As IEnumerator(Of Table) Implements IEnumerable(Of Table).GetEnumerator
-            Return _items.GetEnumerator()
-        End Function
-
-        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _items.GetEnumerator()
-        End Function
     End Class
 
 #End Region
@@ -1880,7 +1633,6 @@ Namespace Microsoft.Office.Interop.Word
     End Class
 
     Public Class TablesOfContents
-        Implements IEnumerable(Of TableOfContents)
         Private ReadOnly _items As New List(Of TableOfContents)
 
         Friend Sub New()
@@ -1897,14 +1649,6 @@ Namespace Microsoft.Office.Interop.Word
                 Return _items(Index - 1)
             End Get
         End Property
-
-        Public Function GetEnumerator() As IEnumerator(Of TableOfContents) Implements IEnumerable(Of TableOfContents).GetEnumerator
-            Return _items.GetEnumerator()
-        End Function
-
-        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _items.GetEnumerator()
-        End Function
     End Class
 
     Public Class TextFrame

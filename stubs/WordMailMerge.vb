@@ -356,13 +356,11 @@ Namespace Microsoft.Office.Interop.Word
     End Class
 
     Public Class MailMergeFieldName
-        Friend Sub New(name As String, index As Integer)
+        Friend Sub New(name As String)
             Me.Name = name
-            Me.Index = index
         End Sub
 
         Public ReadOnly Property Name As String
-        Public ReadOnly Property Index As Integer
     End Class
 
     Public Class MailMergeFieldNames
@@ -371,7 +369,7 @@ Namespace Microsoft.Office.Interop.Word
 
         Friend Sub New(names As List(Of String))
             For i As Integer = 0 To names.Count - 1
-                _items.Add(New MailMergeFieldName(names(i), i + 1))
+                _items.Add(New MailMergeFieldName(names(i)))
             Next
         End Sub
 
@@ -400,14 +398,12 @@ Namespace Microsoft.Office.Interop.Word
     Public Class MailMergeDataField
         Private ReadOnly _source As MailMergeDataSource
 
-        Friend Sub New(source As MailMergeDataSource, name As String, index As Integer)
+        Friend Sub New(source As MailMergeDataSource, name As String)
             _source = source
             Me.Name = name
-            Me.Index = index
         End Sub
 
         Public ReadOnly Property Name As String
-        Public ReadOnly Property Index As Integer
 
         ''' <summary>The value in the active record.</summary>
         Public ReadOnly Property Value As String
@@ -418,13 +414,12 @@ Namespace Microsoft.Office.Interop.Word
     End Class
 
     Public Class MailMergeDataFields
-        Implements IEnumerable(Of MailMergeDataField)
         Private ReadOnly _items As New List(Of MailMergeDataField)
 
         Friend Sub New(source As MailMergeDataSource)
             Dim names As List(Of String) = source.FieldNameList
             For i As Integer = 0 To names.Count - 1
-                _items.Add(New MailMergeDataField(source, names(i), i + 1))
+                _items.Add(New MailMergeDataField(source, names(i)))
             Next
         End Sub
 
@@ -445,14 +440,6 @@ Namespace Microsoft.Office.Interop.Word
                 Return _items(CInt(Index) - 1)
             End Get
         End Property
-
-        Public Function GetEnumerator() As IEnumerator(Of MailMergeDataField) Implements IEnumerable(Of MailMergeDataField).GetEnumerator
-            Return _items.GetEnumerator()
-        End Function
-
-        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _items.GetEnumerator()
-        End Function
     End Class
 
     ''' <summary>
@@ -471,23 +458,12 @@ Namespace Microsoft.Office.Interop.Word
             End Get
         End Property
 
-        Public ReadOnly Property Code As Range
-            Get
-                Return _field.Code
-            End Get
-        End Property
-
         Public Sub Delete()
             _field.Delete()
-        End Sub
-
-        Public Sub [Select]()
-            _field.Result.Select()
         End Sub
     End Class
 
     Public Class MailMergeFields
-        Implements IEnumerable(Of MailMergeField)
         Private ReadOnly _doc As Document
         Private ReadOnly _items As New List(Of MailMergeField)
 
@@ -516,14 +492,6 @@ Namespace Microsoft.Office.Interop.Word
         ''' <summary>Puts a merge field for the named data field in place of the range.</summary>
         Public Function Add(Range As Range, Name As String) As MailMergeField
             Return New MailMergeField(Fields.AddMergeField(_doc, Range, Name))
-        End Function
-
-        Public Function GetEnumerator() As IEnumerator(Of MailMergeField) Implements IEnumerable(Of MailMergeField).GetEnumerator
-            Return _items.GetEnumerator()
-        End Function
-
-        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _items.GetEnumerator()
         End Function
     End Class
 

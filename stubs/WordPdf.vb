@@ -19,12 +19,6 @@ Namespace Microsoft.Office.Interop.Word
     Friend Class LayoutLine
         Friend StartPos As Integer
         Friend ReadOnly Segments As New List(Of LayoutSegment)
-
-        Friend ReadOnly Property Text As String
-            Get
-                Return String.Concat(Segments.Select(Function(s) s.Text))
-            End Get
-        End Property
     End Class
 
     Friend Class LayoutPage

@@ -4,11 +4,7 @@
 Namespace stdole
 
     Public Interface IPictureDisp
-        ReadOnly Property Handle As Integer
-        ReadOnly Property hPal As Integer
         ReadOnly Property Type As Short
-        ReadOnly Property Width As Integer
-        ReadOnly Property Height As Integer
     End Interface
 
 End Namespace
