@@ -220,6 +220,15 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub NextCheckDate_ReadsBackOnlyWhatItEncrypted()
+        Dim encrypted As String = clsFunctions.GetNextCheckStringEncrypted(New Date(2027, 2, 10))
+        Assert.DoesNotContain("20270210", encrypted)
+        Assert.Equal(New Date(2027, 2, 10), Date.Parse(New clsCheckDate With {.EncryptedDate = encrypted}.DecryptNextCheckDate()))
+        Assert.Null(New clsCheckDate With {.EncryptedDate = clsFunctions.GetNextCheckString(New Date(2027, 2, 10))}.DecryptNextCheckDate())
+        Assert.Null(New clsCheckDate With {.EncryptedDate = Nothing}.DecryptNextCheckDate())
+    End Sub
+
+    <Fact>
     Public Sub CheckExtension_AppendsTheExtensionOnlyWhenMissing()
         Assert.Equal("Brief Blume.pdf", clsFunctions.CheckExtension("Brief Blume", ".pdf"))
         Assert.Equal("Brief Blume.PDF", clsFunctions.CheckExtension("Brief Blume.PDF", ".pdf"))
