@@ -11,7 +11,7 @@ Public Class clsEmailClient
 
     Public Sub CreateEmail()
         Try
-            Dim cHyperlink As String = String.Format("mailto:{0}?Subject={1}", EmailAddress, Subject)
+            Dim cHyperlink As String = String.Format("mailto:{0}?Subject={1}", EmailAddress, Uri.EscapeDataString(Subject))
 
             clsFunctions.FollowHyperlink(cHyperlink)
 

@@ -34,9 +34,9 @@ Public Class clsExportExcel
     'First cell of usedrange
     Private Const _cFirstCell As String = "A1"
 
-    'Raise Events
-    Public Event WorkbookAdded()
-    Public Event NewTask()
+    'Raise Events: Shared, because the constructor raises them, so a listener subscribes before it
+    Public Shared Event WorkbookAdded()
+    Public Shared Event NewTask()
 
     Public Property Filename As String
 

@@ -544,6 +544,8 @@ Public Class clsFunctions
         For Each cMobject In cMobjCollection
             cResult = cResult & cMobject(PropertyName).ToString() & "|"
         Next
+        cMobjCollection.Dispose()
+        cMobjSearcher.Dispose()
         cResult = cResult.Substring(0, cResult.Length - 1)
         Return cResult
     End Function

@@ -163,6 +163,16 @@ Partial Public Class clsMailmergeDocument
             Return _CountErrors
         End Get
     End Property
+    ''' <summary>
+    ''' Sections of the record range shorter than ten characters: records the merge left empty,
+    ''' which get no file (see CreatePdfFilesFromMailMergeDocument).
+    ''' </summary>
+    Private _CountExcludedRecords As Integer
+    Public ReadOnly Property CountExcludedRecords As Integer
+        Get
+            Return _CountExcludedRecords
+        End Get
+    End Property
     Private _CountMissingValuesForPlaceholders As Integer
     Public ReadOnly Property CountMissingValuesForPlaceholders As Integer
         Get
@@ -372,9 +382,9 @@ Partial Public Class clsMailmergeDocument
                         blnOnlyEndMark = False
                         strPdfFilename = Nothing
                         rng = objSection.Range
-                        ' Sections shorter than ten characters are treated as empty. They are not
-                        ' counted and get no file and no message, but they still raise
-                        ' SectionChecked.
+                        ' Sections shorter than ten characters are treated as empty. They count
+                        ' as excluded records only and get no file and no message, but they still
+                        ' raise SectionChecked.
                         If rng.End >= rng.Start + 10 Then
                             intCountSectionsWithMailMergeData += 1
                             ' Drops the section's last character, its closing mark, before the
@@ -469,6 +479,8 @@ Partial Public Class clsMailmergeDocument
                                 _CountMissingValuesForPlaceholders += 1
                                 _Messages.Add(New MessageModel() With {.RecordNumber = intSectionNumber, .MessageText = strMessageMissingValueForPlaceholder})
                             End If
+                        Else
+                            _CountExcludedRecords += 1
                         End If
                         ' Reports progress with the non-empty count, so the value repeats for
                         ' empty sections.
@@ -658,9 +670,9 @@ Partial Public Class clsMailmergeDocument
                     If intFileNumber = 0 Then
                         GetPdfFilename = Path.Combine(strPdfFilename, strPdfFilenameWithoutDirectory) & strExtension
                     Else
-                        ' The number is inserted by replacing .pdf in the combined path, so
+                        ' The number goes before the closing .pdf of the combined path, so
                         ' C:\Out\Invoice.pdf becomes C:\Out\Invoice_1.pdf.
-                        GetPdfFilename = (Path.Combine(strPdfFilename, strPdfFilenameWithoutDirectory) & strExtension).Replace(_cExtensionPdf, _cUnderscore & intFileNumber.ToString & _cExtensionPdf)
+                        GetPdfFilename = Path.ChangeExtension(Path.Combine(strPdfFilename, strPdfFilenameWithoutDirectory) & strExtension, Nothing) & _cUnderscore & intFileNumber.ToString & _cExtensionPdf
                     End If
                     If Not clsFunctions.ExistsFile(GetPdfFilename) Then
                         blnEndOfLoop = True

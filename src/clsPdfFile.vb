@@ -235,8 +235,8 @@ Public Class clsPdfFile
                 If intCount = 0 Then
                     strReturn = System.IO.Path.Combine(strDir, strFilename) & strExtension
                 Else
-                    ' The counter is inserted by replacing ".pdf" in the built path with "_n.pdf".
-                    strReturn = (System.IO.Path.Combine(strDir, strFilename) & strExtension).Replace(_cExtensionPdf, _cUnderscore & intCount.ToString & _cExtensionPdf)
+                    ' The counter goes before the closing ".pdf" of the built path, as "_n.pdf".
+                    strReturn = System.IO.Path.ChangeExtension(System.IO.Path.Combine(strDir, strFilename) & strExtension, Nothing) & _cUnderscore & intCount.ToString & _cExtensionPdf
                 End If
 
                 If Not clsFunctions.ExistsFile(strReturn) Then

@@ -22,9 +22,9 @@ Public Class clsRegistry
     End Sub
 
     ''' <summary>
-    ''' Returns String.Empty when the key does not exist or when anything fails. This includes an
-    ''' absent value, because GetValue then gives Nothing and ToString throws into the empty catch.
-    ''' Non-string values come back as their ToString text.
+    ''' Returns String.Empty when the key does not exist, when the value is absent (GetValue then
+    ''' gives its default String.Empty) or when anything fails. Non-string values come back as
+    ''' their ToString text.
     ''' </summary>
     Public Function GetRegistryValue(ByVal SubKeyName As String, ByVal key As String) As String
 
@@ -36,7 +36,7 @@ Public Class clsRegistry
 
             objKey = Registry.CurrentUser.OpenSubKey(SubKeyName)
             If objKey IsNot Nothing Then
-                strValue = objKey.GetValue(key).ToString
+                strValue = objKey.GetValue(key, String.Empty).ToString
                 If strValue Is Nothing Then
                     strValue = String.Empty
                 End If
@@ -115,8 +115,8 @@ Public Class clsRegistry
     End Function
 
     ''' <summary>
-    ''' Opens the key writable and removes the value. A missing key is skipped, and a missing value
-    ''' or any other failure is swallowed, so the result is True every time.
+    ''' Opens the key writable and removes the value. A missing key or value is skipped, and any
+    ''' other failure is swallowed, so the result is True every time.
     ''' </summary>
     Public Function DeleteRegistryValue(ByVal key As String) As Boolean
 
@@ -125,7 +125,7 @@ Public Class clsRegistry
 
             Dim objKey As RegistryKey = Registry.CurrentUser.OpenSubKey(_SubKey, True)
             If objKey IsNot Nothing Then
-                objKey.DeleteValue(key)
+                objKey.DeleteValue(key, False)
                 objKey.Close()
             End If
 
@@ -174,6 +174,10 @@ Public Class clsRegistry
             'Some other exception has been raised. Throw a general
             '    exception back to the caller.
             Throw New Exception
+        Finally
+            If objKey IsNot Nothing Then
+                objKey.Close()
+            End If
         End Try
 
     End Function

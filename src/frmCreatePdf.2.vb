@@ -702,8 +702,8 @@ Partial Public Class frmCreatePdf
 	''' <summary>
 	''' Restores the stored settings from the custom XML part found by namespace, reading each value
 	''' by element name with the part's prefix. Numeric text is cast to the enums, while other text
-	''' falls back to NoCreating, Skip and EndOfDocument. Without a part, every local keeps its
-	''' default: enums 0, Booleans False, strings Nothing.
+	''' falls back to NoCreating, Skip, CreatingWithoutMerging and EndOfDocument. Without a part,
+	''' every local keeps its default: enums 0, Booleans False, strings Nothing.
 	''' </summary>
 	Private Sub SetFormFields()
 		Dim cxpNr As Microsoft.Office.Core.CustomXMLPart
@@ -752,7 +752,7 @@ Partial Public Class frmCreatePdf
 			If IsNumeric(value) Then
 				mergeMode = CType(CInt(value), enMergeMode)
 			Else
-				existingFileMode = enExistingFileMode.Skip
+				mergeMode = enMergeMode.CreatingWithoutMerging
 			End If
 
 			value = GetValueFromCustomXCmlPart(cxpNr, "insertparametermode", prefix)

@@ -233,9 +233,10 @@ Partial Public Class frmCreatePdf
                 .IsCurrentRecord = rdbCurrentRecord.Checked
                 .ShowPdfFile = chkOpenPdfFiles.Checked
                 .OptionsPdfFile = _OptionsPdfFile
-                ' A result document merged just now holds only the chosen records, as sections 1, 2, ...
+                ' A result document merged just now holds only the chosen records, as sections 1, 2, ...,
+                ' followed by the empty last section
                 .FromRecord = If(_IsMailmergeResultDocument, CInt(tboFrom.Text), 1)
-                .ToRecord = If(_IsMailmergeResultDocument, CInt(tboTo.Text), MailMergeDocument.Sections.Count)
+                .ToRecord = If(_IsMailmergeResultDocument, CInt(tboTo.Text), MailMergeDocument.Sections.Count - 1)
                 ' MaxFiles is set only for the demo version; otherwise it stays at whatever
                 ' clsMailmergeDocument holds.
                 If _IsDemoVersion Then
@@ -270,6 +271,7 @@ Partial Public Class frmCreatePdf
                 countFilesCreated = .CountFilesCreated
                 countFilesSkipped = .CountFilesSkipped
                 countErrors = .CountErrors
+                countExcludedRecords = .CountExcludedRecords
                 countMissingValues = .CountMissingValuesForPlaceholders
             End With
         End If

@@ -60,15 +60,15 @@ Public Class frmOptionsPdfFile
     End Sub
 
     ''' <summary>
-    ''' Order matters because the PdfA assignment fires its handler. Example: PdfACompatible True
-    ''' and BitmapMissingFonts False. The handler checks and disables chkTxtAsBitmap, then the last
-    ''' line unchecks it again, and the box stays disabled.
+    ''' Order matters because the PdfA assignment fires its handler, so it comes last. Example:
+    ''' PdfACompatible True and BitmapMissingFonts False. chkTxtAsBitmap is unchecked first, then
+    ''' the handler checks and disables it, as the PDF/A rule demands.
     ''' </summary>
     Private Sub AssignControlValues()
         chkDocumentProperties.Checked = _OptionsPdfFile.IncludeDocProps
         chkDocumentStructureTags.Checked = _OptionsPdfFile.DocStructureTags
-        chkPdfA.Checked = _OptionsPdfFile.PdfACompatible
         chkTxtAsBitmap.Checked = _OptionsPdfFile.BitmapMissingFonts
+        chkPdfA.Checked = _OptionsPdfFile.PdfACompatible
     End Sub
 
     ''' <summary>

@@ -102,6 +102,9 @@ Public Class JobTests
     Public Sub CreatePdf_SerienmailWorkbookSaved_WithFieldsAndPdfPaths()
         Dim addIn As ThisAddIn = Start()
         Dim outFolder As String = NewFolder()
+        Dim raised As New List(Of String)
+        AddHandler clsExportExcel.NewTask, Sub() raised.Add("NewTask")
+        AddHandler clsExportExcel.WorkbookAdded, Sub() raised.Add("WorkbookAdded")
         WithDialog(Of frmCreatePdf)(Sub() Ribbon(addIn).CreatePdf(Nothing),
             Sub(frm)
                 frm.tboOrdner.Text = outFolder
@@ -118,6 +121,7 @@ Public Class JobTests
                 frm.btnNext.PerformClick()
                 frm.btnCreate.PerformClick()
             End Sub)
+        Assert.Equal({"NewTask", "WorkbookAdded"}, raised)
         Using package As New OfficeOpenXml.ExcelPackage(New FileInfo(Path.Combine(outFolder, "Serienmail.xlsx")))
             Dim sheet As OfficeOpenXml.ExcelWorksheet = package.Workbook.Worksheets(1)
             Assert.Equal(4, sheet.Dimension.End.Row)
@@ -147,6 +151,17 @@ Public Class JobTests
                 Assert.Equal("Brief <Name> <SD_jjjj-mm-tt>.pdf", frm.tboDateiname.Text)
                 Assert.True(Find(Of RadioButton)(frm, "rdbOverwrite").Checked)
                 Assert.True(frm.rdbCreatingWithMerging.Checked)
+            End Sub)
+        ' A stored part without a merge mode, with PDF/A but without bitmap text
+        Dim part As Microsoft.Office.Core.CustomXMLPart = addIn.Application.Documents(1).CustomXMLParts(1)
+        part.SelectSingleNode("//*[local-name()='mergemode']").Text = ""
+        part.SelectSingleNode("//*[local-name()='pdfacompliant']").Text = "true"
+        part.SelectSingleNode("//*[local-name()='savetextasbitmap']").Text = "false"
+        WithDialog(Of frmCreatePdf)(Sub() Ribbon(addIn).CreatePdf(Nothing),
+            Sub(frm)
+                Assert.True(Find(Of RadioButton)(frm, "rdbOverwrite").Checked)
+                WithDialog(Of frmOptionsPdfFile)(Sub() frm.btnOptionsPdfFile.PerformClick(),
+                    Sub(options) Assert.True(options.chkTxtAsBitmap.Checked))
             End Sub)
         Assert.True(File.Exists(Path.Combine(outFolder, "Berlin", "Brief Blume3 " & Date.Today.ToString("yyyy-MM-dd") & ".pdf")))
     End Sub

@@ -12,7 +12,7 @@ Public Class RuleTests
     <Fact>
     Public Sub ExistingPdf_IsSkippedThenNumberedThenOverwritten()
         Dim addIn As ThisAddIn = Start()
-        Dim outFolder As String = NewFolder()
+        Dim outFolder As String = Directory.CreateDirectory(Path.Combine(NewFolder(), "Briefe.pdf")).FullName
         Dim first As String = Path.Combine(outFolder, "Brief Blume1.pdf")
         File.WriteAllText(first, "alt")
         WithDialog(Of frmCreatePdf)(Sub() Ribbon(addIn).CreatePdf(Nothing),
@@ -36,8 +36,14 @@ Public Class RuleTests
                 Find(Of RadioButton)(frm, "rdbOverwrite").Checked = True
                 NextAndCreate(frm)
                 Assert.Contains("Vera1 Blume1", PdfText(first))
+
+                frm.btn1.PerformClick()
+                frm.rdbCreatingWithoutMerging.Checked = True
+                Find(Of RadioButton)(frm, "rdbCreateNewFileName").Checked = True
+                NextAndCreate(frm)
+                Assert.Contains("Vera1 Blume1", PdfText(Path.Combine(outFolder, "Brief Blume1_2.pdf")))
             End Sub)
-        Assert.Equal(6, Directory.GetFiles(outFolder).Length)
+        Assert.Equal(9, Directory.GetFiles(outFolder).Length)
     End Sub
 
     <Fact>
@@ -99,6 +105,7 @@ Public Class RuleTests
                 NextAndCreate(frm)
                 Assert.Contains(String.Format(Res.frmCreatePdfStrings.cMessageNewFiles, 2), frm.tboNotes2.Text)
                 Assert.Contains(String.Format(Res.frmCreatePdfStrings.cMessageMissingValuesForPlaceholders, 0), frm.tboNotes2.Text)
+                Assert.Contains(String.Format(Res.frmCreatePdfStrings.cMessageExcludedRecords, 1), frm.tboNotes2.Text)
                 Assert.DoesNotContain(Res.frmCreatePdfStrings.cMessageNewDocument, frm.tboNotes2.Text)
             End Sub)
         Assert.Equal({"Berlin.pdf", "Bonn.pdf"}, Directory.GetFiles(outFolder).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
