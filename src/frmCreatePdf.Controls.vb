@@ -16,14 +16,14 @@ Partial Public Class frmCreatePdf
 	Private Sub btnCreate_Click(sender As Object, e As EventArgs) Handles btnCreate.Click
 		Dim isRecordsToCombine As Boolean
 		Dim doc As Word.Document = Nothing
-		Dim b_result As Boolean
+		Dim bResult As Boolean
 
 		' Runs before any branch, so it happens whether or not any files are created afterwards.
 		CreateCustomXmlPart()
 		RenameCancelButton()
 
 		If Me.rdbCreatingWithoutMerging.Checked Then
-			b_result = CreatePdfFiles()
+			bResult = CreatePdfFiles()
 		Else
 			' isRecordsToCombine is False only when the "no creating" workbook option is checked;
 			' both workbook options pass True to CreateMailMergeDocument.
@@ -34,24 +34,24 @@ Partial Public Class frmCreatePdf
 			End If
 
 			' With OnlyMerging checked, the new merge document is neither exported nor closed, and
-			' b_result stays False. So no folder, PDF or workbook follow-up runs.
+			' bResult stays False. So no folder, PDF or workbook follow-up runs.
 			If Not _IsMailmergeResultDocument Then
 				doc = CreateMailMergeDocument(isRecordsToCombine)
 
 				If Me.rdbCreatingWithMerging.Checked AndAlso doc IsNot Nothing Then
-					b_result = CreatePdfFilesFomMailmergeDocument(doc)
+					bResult = CreatePdfFilesFromMailmergeDocument(doc)
 					CloseMailmergeDocument(doc)
 				End If
 			Else
 				' _doc is the active document that CheckActiveDocument stored; it is exported here
 				' but not closed.
-				b_result = CreatePdfFilesFomMailmergeDocument(_doc)
+				bResult = CreatePdfFilesFromMailmergeDocument(_doc)
 			End If
 		End If
 
 		' The follow-up steps run only after a successful PDF creation, and the Excel workbook is
 		' skipped when the "no creating" option is checked.
-		If b_result Then
+		If bResult Then
 			OpenBasefolder()
 			OpenPdfFiles()
 
@@ -69,15 +69,10 @@ Partial Public Class frmCreatePdf
 		Me.Close()
 	End Sub
 
-	Private Sub btnPrevious_Click(sender As Object, e As EventArgs)
-		Me._PageNumber -= 1
-		UpdateUI()
-	End Sub
-
 	''' <summary>
 	''' UpdateUI disables btnPrevious on page 1, so this button cannot take _PageNumber below 1.
 	''' </summary>
-	Private Sub b_previous_Click(sender As Object, e As EventArgs) Handles btnPrevious.Click
+	Private Sub btnPrevious_Click(sender As Object, e As EventArgs) Handles btnPrevious.Click
 		Me._PageNumber -= 1
 		UpdateUI()
 	End Sub
@@ -195,7 +190,7 @@ Partial Public Class frmCreatePdf
 
 	Private Sub rdbNoCreating_CheckedChanged(sender As Object, e As EventArgs) Handles rdbNoCreating.CheckedChanged
 		If Me.rdbNoCreating.Checked Then
-			Me.rdnNoCreating2.Checked = True
+			Me.rdbNoCreating2.Checked = True
 		End If
 	End Sub
 
@@ -220,14 +215,14 @@ Partial Public Class frmCreatePdf
 		End If
 	End Sub
 
-	Private Sub rdbCreatingWiIthMergin_CheckedChanged(sender As Object, e As EventArgs) Handles rdbCreatingWithMerging.CheckedChanged
+	Private Sub rdbCreatingWithMerging_CheckedChanged(sender As Object, e As EventArgs) Handles rdbCreatingWithMerging.CheckedChanged
 		If Me.rdbCreatingWithMerging.Checked Then
 			Me.gboInsertParameters.Enabled = True
 		End If
 	End Sub
 
 	''' <summary>
-	''' ResetTextboxesFormTo sits outside the If, so it runs on both the check and the uncheck
+	''' ResetTextboxesFromTo sits outside the If, so it runs on both the check and the uncheck
 	''' event.
 	''' </summary>
 	Private Sub rdbAllRecords_CheckedChanged(sender As Object, e As EventArgs) Handles rdbAllRecords.CheckedChanged
@@ -235,7 +230,7 @@ Partial Public Class frmCreatePdf
 			Me.rdbAllRecords2.Checked = True
 		End If
 
-		ResetTextboxesFormTo(Me.rdbAllRecords)
+		ResetTextboxesFromTo(Me.rdbAllRecords)
 	End Sub
 
 	Private Sub rdbCurrentRecord_CheckedChanged(sender As Object, e As EventArgs) Handles rdbCurrentRecord.CheckedChanged
@@ -243,12 +238,12 @@ Partial Public Class frmCreatePdf
 			Me.rdbCurrentRecord2.Checked = True
 		End If
 
-		ResetTextboxesFormTo(Me.rdbCurrentRecord)
+		ResetTextboxesFromTo(Me.rdbCurrentRecord)
 	End Sub
 
 	''' <summary>
 	''' Only the from/to choice enables the range boxes; the other two range choices go through
-	''' ResetTextboxesFormTo instead.
+	''' ResetTextboxesFromTo instead.
 	''' </summary>
 	Private Sub rdbFromTo_CheckedChanged(sender As Object, e As EventArgs) Handles rdbFromTo.CheckedChanged
 		If Me.rdbFromTo.Checked Then
@@ -393,7 +388,7 @@ Partial Public Class frmCreatePdf
 	''' For "all records" and "current record" the range boxes are locked and show the activated
 	''' record range; only the from/to choice unlocks them (see rdbFromTo_CheckedChanged).
 	''' </summary>
-	Private Sub ResetTextboxesFormTo(rdb As RadioButton)
+	Private Sub ResetTextboxesFromTo(rdb As RadioButton)
 		If rdb.Checked Then
 			Me.tboFrom.Text = _FirstActivatedRecordNumber.ToString()
 			Me.tboTo.Text = _LastActivatedRecordNumber.ToString()
@@ -706,7 +701,7 @@ Partial Public Class frmCreatePdf
 	''' every local keeps its default: enums 0, Booleans False, strings Nothing.
 	''' </summary>
 	Private Sub SetFormFields()
-		Dim cxpNr As Microsoft.Office.Core.CustomXMLPart
+		Dim cxp As Microsoft.Office.Core.CustomXMLPart
 		Dim prefix As String = Nothing
 
 		Dim pdfFileDirectory As String = Nothing
@@ -723,39 +718,39 @@ Partial Public Class frmCreatePdf
 		Dim openBaseFolder As Boolean
 		Dim openPdfFiles As Boolean
 
-		cxpNr = GetCustomXmlPartByNamespace(_cNamespaceSelvevik)
+		cxp = GetCustomXmlPartByNamespace(_cNamespaceSelvevik)
 
-		If cxpNr IsNot Nothing Then
-			prefix = GetPrefix(cxpNr)
+		If cxp IsNot Nothing Then
+			prefix = GetPrefix(cxp)
 
-			pdfFileDirectory = GetValueFromCustomXCmlPart(cxpNr, "pdfdirectory", prefix)
-			pdfFileName = GetValueFromCustomXCmlPart(cxpNr, "pdffilename", prefix)
+			pdfFileDirectory = GetValueFromCustomXmlPart(cxp, "pdfdirectory", prefix)
+			pdfFileName = GetValueFromCustomXmlPart(cxp, "pdffilename", prefix)
 
-			workbookDirectory = GetValueFromCustomXCmlPart(cxpNr, "workbookdirectory", prefix)
-			workbookFileName = GetValueFromCustomXCmlPart(cxpNr, "workbookfilename", prefix)
+			workbookDirectory = GetValueFromCustomXmlPart(cxp, "workbookdirectory", prefix)
+			workbookFileName = GetValueFromCustomXmlPart(cxp, "workbookfilename", prefix)
 
-			value = GetValueFromCustomXCmlPart(cxpNr, "workbookmode", prefix)
+			value = GetValueFromCustomXmlPart(cxp, "workbookmode", prefix)
 			If IsNumeric(value) Then
 				workbookMode = CType(CInt(value), enWorkbookMode)
 			Else
 				workbookMode = enWorkbookMode.NoCreating
 			End If
 
-			value = GetValueFromCustomXCmlPart(cxpNr, "existingfilemode", prefix)
+			value = GetValueFromCustomXmlPart(cxp, "existingfilemode", prefix)
 			If IsNumeric(value) Then
 				existingFileMode = CType(CInt(value), enExistingFileMode)
 			Else
 				existingFileMode = enExistingFileMode.Skip
 			End If
 
-			value = GetValueFromCustomXCmlPart(cxpNr, "mergemode", prefix)
+			value = GetValueFromCustomXmlPart(cxp, "mergemode", prefix)
 			If IsNumeric(value) Then
 				mergeMode = CType(CInt(value), enMergeMode)
 			Else
 				mergeMode = enMergeMode.CreatingWithoutMerging
 			End If
 
-			value = GetValueFromCustomXCmlPart(cxpNr, "insertparametermode", prefix)
+			value = GetValueFromCustomXmlPart(cxp, "insertparametermode", prefix)
 			If IsNumeric(value) Then
 				insertParameterMode = CType(CInt(value), enInsertParameterMode)
 			Else
@@ -764,24 +759,22 @@ Partial Public Class frmCreatePdf
 
 			_OptionsPdfFile = New clsOptionsPdfFile
 
-			value = GetValueFromCustomXCmlPart(cxpNr, "documentproperties", prefix)
+			value = GetValueFromCustomXmlPart(cxp, "documentproperties", prefix)
 			_OptionsPdfFile.IncludeDocProps = GetValueAsBoolean(value)
 
-			value = GetValueFromCustomXCmlPart(cxpNr, "documentstructuretags", prefix)
+			value = GetValueFromCustomXmlPart(cxp, "documentstructuretags", prefix)
 			_OptionsPdfFile.DocStructureTags = GetValueAsBoolean(value)
 
-			value = GetValueFromCustomXCmlPart(cxpNr, "pdfacompliant", prefix)
+			value = GetValueFromCustomXmlPart(cxp, "pdfacompliant", prefix)
 			_OptionsPdfFile.PdfACompatible = GetValueAsBoolean(value)
 
-			value = GetValueFromCustomXCmlPart(cxpNr, "savetextasbitmap", prefix)
+			value = GetValueFromCustomXmlPart(cxp, "savetextasbitmap", prefix)
 			_OptionsPdfFile.BitmapMissingFonts = GetValueAsBoolean(value)
 
-			value = GetValueFromCustomXCmlPart(cxpNr, "openbasefolder" _
-										  .ToLower(), prefix)
+			value = GetValueFromCustomXmlPart(cxp, "openbasefolder", prefix)
 			openBaseFolder = GetValueAsBoolean(value)
 
-			value = GetValueFromCustomXCmlPart(cxpNr, "openpdffiles" _
-										  .ToLower(), prefix)
+			value = GetValueFromCustomXmlPart(cxp, "openpdffiles", prefix)
 			openPdfFiles = GetValueAsBoolean(value)
 		End If
 
@@ -859,7 +852,7 @@ Partial Public Class frmCreatePdf
 
 	''' <summary>
 	''' Asks the part's namespace manager which prefix maps to the namespace, so the XPath in
-	''' GetValueFromCustomXCmlPart matches however the part declares it.
+	''' GetValueFromCustomXmlPart matches however the part declares it.
 	''' </summary>
 	Private Function GetPrefix(ByRef cxp As Microsoft.Office.Core.CustomXMLPart) As String
 
@@ -885,15 +878,15 @@ Partial Public Class frmCreatePdf
 	''' "//ns0:pdfdirectory", and takes the first match anywhere in the part. A missing node or any
 	''' exception returns Nothing, so callers treat both the same way.
 	''' </summary>
-	Private Function GetValueFromCustomXCmlPart(ByRef cxp As Microsoft.Office.Core.CustomXMLPart, Nodename As String, Prefix As String) As String
-		Dim nodes As Microsoft.Office.Core.CustomXMLNode
+	Private Function GetValueFromCustomXmlPart(ByRef cxp As Microsoft.Office.Core.CustomXMLPart, Nodename As String, Prefix As String) As String
+		Dim node As Microsoft.Office.Core.CustomXMLNode
 		Dim value As String = Nothing
 
 		Try
-			nodes = cxp.SelectSingleNode("//" & Prefix & ":" & Nodename)
+			node = cxp.SelectSingleNode("//" & Prefix & ":" & Nodename)
 
-			If nodes IsNot Nothing Then
-				value = nodes.Text
+			If node IsNot Nothing Then
+				value = node.Text
 			End If
 
 		Catch ex As Exception
@@ -913,11 +906,11 @@ Partial Public Class frmCreatePdf
 		Dim app As Word.Application
 		Dim Msg As String = Nothing
 
-		Dim message1 As String = My.Resources.frmCreatePdfStrings.cMessageNoDocument
-		Dim message2 As String = My.Resources.frmCreatePdfStrings.cMessageSerienbrief
-		Dim message3 As String = My.Resources.frmCreatePdfStrings.cMessageWrongStatus
-		Dim message4 As String = My.Resources.frmCreatePdfStrings.cMessageWizard
-		Dim message5 As String = My.Resources.frmCreatePdfStrings.cMessageNoFields
+		Dim messageNoDocument As String = My.Resources.frmCreatePdfStrings.cMessageNoDocument
+		Dim messageSerienbrief As String = My.Resources.frmCreatePdfStrings.cMessageSerienbrief
+		Dim messageWrongStatus As String = My.Resources.frmCreatePdfStrings.cMessageWrongStatus
+		Dim messageWizard As String = My.Resources.frmCreatePdfStrings.cMessageWizard
+		Dim messageNoFields As String = My.Resources.frmCreatePdfStrings.cMessageNoFields
 
 		app = Globals.ThisAddIn.Application
 
@@ -935,15 +928,15 @@ Partial Public Class frmCreatePdf
 						' True.
 						If _doc.MailMerge.Fields.Count = 0 Then
 							' Checking for MailmergeFields in other places
-							If Not ExistMailMergeFieldsinOtherPlaces() Then
-								Msg = message5
+							If Not ExistMailMergeFieldsInOtherPlaces() Then
+								Msg = messageNoFields
 							End If
 						End If
 					Else
-						Msg = message4
+						Msg = messageWizard
 					End If
 				Else
-					Msg = message3
+					Msg = messageWrongStatus
 				End If
 			Else
 				' CheckForMailmergeDocument leaves a specific reason in _ErrorMessage, which is
@@ -956,12 +949,12 @@ Partial Public Class frmCreatePdf
 					If Not String.IsNullOrEmpty(_ErrorMessage) Then
 						Msg = _ErrorMessage
 					Else
-						Msg = message2
+						Msg = messageSerienbrief
 					End If
 				End If
 			End If
 		Else
-			Msg = message1
+			Msg = messageNoDocument
 		End If
 
 		If Not String.IsNullOrEmpty(Msg) Then
@@ -983,7 +976,7 @@ Partial Public Class frmCreatePdf
 	''' Searches text boxes, headers and footers in that order and stops at the first place that
 	''' holds merge fields.
 	''' </summary>
-	Private Function ExistMailMergeFieldsinOtherPlaces() As Boolean
+	Private Function ExistMailMergeFieldsInOtherPlaces() As Boolean
 		Dim result As Boolean = True
 
 		Dim Info As New clsInfoDocument

@@ -10,7 +10,7 @@ Partial Public Class frmCreatePdf
 
     ''' <summary>
     ''' Drives the export of one PDF per merge record and reports the result to the user.
-    ''' CreatePdfFilesFomMailmergeDocument passes the dialog's folder, file-name pattern, overwrite
+    ''' CreatePdfFilesFromMailmergeDocument passes the dialog's folder, file-name pattern, overwrite
     ''' mode, record range, PDF options and Serienmail table to a clsMailmergeDocument. It then
     ''' turns that object's counters and messages into the text in tboNotes2. _arrSerienmail must be
     ''' sized and given its header row by GetSelectedMailmergeFieldsForSerienmail before the export,
@@ -75,14 +75,6 @@ Partial Public Class frmCreatePdf
     ''' new report is placed below them.
     ''' </summary>
     Private _IsMailmergeResultDocument As Boolean
-
-#End Region
-
-#Region "Controls"
-
-#End Region
-
-#Region "Properties"
 
 #End Region
 
@@ -196,7 +188,7 @@ Partial Public Class frmCreatePdf
     ''' placed before it. An exception, including a CInt failure on the record-range boxes, makes
     ''' the result False. The counters are still read from _mmc when it exists.
     ''' </summary>
-    Private Function CreatePdfFilesFomMailmergeDocument(ByRef MailMergeDocument As Word.Document) As Boolean
+    Private Function CreatePdfFilesFromMailmergeDocument(ByRef MailMergeDocument As Word.Document) As Boolean
         Dim result As Boolean = True
         Dim message As String = Nothing
         Dim messages As List(Of MessageModel) = Nothing
@@ -388,7 +380,7 @@ Partial Public Class frmCreatePdf
     ''' <summary>
     ''' Creates the PDF files without merging, one per record of the main document itself, through
     ''' clsPdfFile (_pdf, whose DocumentChecked event updates the counter). Settings and report are
-    ''' the same as in CreatePdfFilesFomMailmergeDocument.
+    ''' the same as in CreatePdfFilesFromMailmergeDocument.
     ''' </summary>
     Private Function CreatePdfFiles() As Boolean
         Dim result As Boolean = True
@@ -600,9 +592,7 @@ Partial Public Class frmCreatePdf
     ''' serialized options. Later lookups then find the current settings.
     ''' </summary>
     Private Sub CreateCustomXmlPart()
-        Dim properties As New clsCustomXmlPart
-        ' This call replaces the instance created on the line above.
-        properties = GetPropertiesOfCustomXmlPArt()
+        Dim properties As clsCustomXmlPart = GetPropertiesOfCustomXmlPart()
         Dim part As CustomXMLPart
         Dim manager As New CustomXmlPartManager With {.NamespaceSelvevik = _cNamespaceSelvevik, .NamespacePrefix = _cNamespacePrefix}
         Dim xml As String = manager.GetSerializedText(properties)
@@ -618,12 +608,12 @@ Partial Public Class frmCreatePdf
     ''' only in the saving mode. When no PDF options were ever chosen, fixed defaults are stored:
     ''' document properties on, structure tags on, PDF/A off, bitmap text on.
     ''' </summary>
-    Private Function GetPropertiesOfCustomXmlPArt() As clsCustomXmlPart
+    Private Function GetPropertiesOfCustomXmlPart() As clsCustomXmlPart
         Dim properties As New clsCustomXmlPart
         Dim modeWorkbook As enWorkbookMode = GetWorkbookMode()
         Dim modeExistingFile As enExistingFileMode = GetExistingFileMode()
         Dim modeMerge As enMergeMode = GetMergeMode()
-        Dim modeInsertParameter As enInsertParameterMode = GetInsertParametermode()
+        Dim modeInsertParameter As enInsertParameterMode = GetInsertParameterMode()
         With properties
             .PdfDirectory = tboOrdner.Text
             .PdfFilename = tboDateiname.Text
@@ -688,7 +678,7 @@ Partial Public Class frmCreatePdf
         Return result
     End Function
 
-    Private Function GetInsertParametermode() As enInsertParameterMode
+    Private Function GetInsertParameterMode() As enInsertParameterMode
         Dim result As enInsertParameterMode
         If rdbInsertParametersEndOfDocument.Checked Then
             result = enInsertParameterMode.EndOfDocument
@@ -765,7 +755,7 @@ Partial Public Class frmCreatePdf
     ''' the first ".pdf", or at the end, with the caret placed before the extension.
     ''' </summary>
     Private Sub InsertTextIntoTextBox(ByRef tbo As TextBox, e As DragEventArgs)
-        Dim placeholder As String = "<" & Convert.ToString(e.Data.GetData(Type.GetType("System.String"))) & ">"
+        Dim placeholder As String = "<" & Convert.ToString(e.Data.GetData(GetType(String))) & ">"
         Dim position As Integer = tbo.Text.IndexOf(_cExtensionPdf)
         Dim lengthExtension As Integer
         If position < 0 Then
@@ -949,7 +939,7 @@ Partial Public Class frmCreatePdf
     End Enum
 
     ''' <summary>
-    ''' Decides in GetPropertiesOfCustomXmlPArt whether the workbook folder and file name are
+    ''' Decides in GetPropertiesOfCustomXmlPart whether the workbook folder and file name are
     ''' stored.
     ''' </summary>
     Private Enum enWorkbookMode As Integer

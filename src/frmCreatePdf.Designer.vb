@@ -102,7 +102,7 @@ Partial Public Class frmCreatePdf
         Me.lblTo2 = New System.Windows.Forms.Label()
         Me.tboTo2 = New System.Windows.Forms.TextBox()
         Me.gboExcelWorkbook2 = New System.Windows.Forms.GroupBox()
-        Me.rdnNoCreating2 = New System.Windows.Forms.RadioButton()
+        Me.rdbNoCreating2 = New System.Windows.Forms.RadioButton()
         Me.rdbCreatingWithoutSaving2 = New System.Windows.Forms.RadioButton()
         Me.rdbCreatingWithSaving2 = New System.Windows.Forms.RadioButton()
         Me.rdbAppendNewAttachment2 = New System.Windows.Forms.RadioButton()
@@ -1062,7 +1062,7 @@ Partial Public Class frmCreatePdf
         '
         'gboExcelWorkbook2
         '
-        Me.gboExcelWorkbook2.Controls.Add(Me.rdnNoCreating2)
+        Me.gboExcelWorkbook2.Controls.Add(Me.rdbNoCreating2)
         Me.gboExcelWorkbook2.Controls.Add(Me.rdbCreatingWithoutSaving2)
         Me.gboExcelWorkbook2.Controls.Add(Me.rdbCreatingWithSaving2)
         Me.gboExcelWorkbook2.Controls.Add(Me.rdbAppendNewAttachment2)
@@ -1076,17 +1076,17 @@ Partial Public Class frmCreatePdf
         Me.gboExcelWorkbook2.TabStop = False
         Me.gboExcelWorkbook2.Text = "Serienmail-Arbeitsmappe"
         '
-        'rdnNoCreating2
+        'rdbNoCreating2
         '
-        Me.rdnNoCreating2.AutoSize = True
-        Me.rdnNoCreating2.Enabled = False
-        Me.rdnNoCreating2.ForeColor = System.Drawing.SystemColors.ControlText
-        Me.rdnNoCreating2.Location = New System.Drawing.Point(12, 20)
-        Me.rdnNoCreating2.Name = "rdnNoCreating2"
-        Me.rdnNoCreating2.Size = New System.Drawing.Size(128, 17)
-        Me.rdnNoCreating2.TabIndex = 79
-        Me.rdnNoCreating2.Text = "Keine Arbeitsmappe"
-        Me.rdnNoCreating2.UseVisualStyleBackColor = True
+        Me.rdbNoCreating2.AutoSize = True
+        Me.rdbNoCreating2.Enabled = False
+        Me.rdbNoCreating2.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.rdbNoCreating2.Location = New System.Drawing.Point(12, 20)
+        Me.rdbNoCreating2.Name = "rdbNoCreating2"
+        Me.rdbNoCreating2.Size = New System.Drawing.Size(128, 17)
+        Me.rdbNoCreating2.TabIndex = 79
+        Me.rdbNoCreating2.Text = "Keine Arbeitsmappe"
+        Me.rdbNoCreating2.UseVisualStyleBackColor = True
         '
         'rdbCreatingWithoutSaving2
         '

@@ -23,7 +23,7 @@ Partial Public Class frmCreatePdf
     Friend WithEvents chkOpenBaseFolder As System.Windows.Forms.CheckBox
     Friend WithEvents rdbCreatingWithSaving2 As System.Windows.Forms.RadioButton
     Friend WithEvents rdbCreatingWithoutSaving2 As System.Windows.Forms.RadioButton
-    Friend WithEvents rdnNoCreating2 As System.Windows.Forms.RadioButton
+    Friend WithEvents rdbNoCreating2 As System.Windows.Forms.RadioButton
     Friend WithEvents lblOrdner As System.Windows.Forms.Label
     Friend WithEvents gboNotes As System.Windows.Forms.GroupBox
     Friend WithEvents tboNotes As System.Windows.Forms.TextBox
@@ -110,7 +110,7 @@ Partial Public Class frmCreatePdf
     Private _CountTablesOfContents As Integer
     Private _CountSections As Integer
 
-    Private Sub frmSerienbriefPdf_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmCreatePdf_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim bFields As Boolean
 
         ' The page panels are stacked inside pnlContainer. Setting _PageNumber to 1 and bringing
