@@ -35,12 +35,12 @@ Public Class clsDocumentMailmergeFields
                     oListMailmergeFields = New List(Of clsMailmergeField)
 
                     For Each oField As Word.MailMergeFieldName In .DataSource.FieldNames
-                        Dim oField1 As New clsMailmergeField()
-                        oField1.FieldName = oField.Name
-                        oField1.CaptionSerienmail = oField.Name
-                        oField1.ApplyFieldToSerienmail = True
+                        Dim oMailmergeField As New clsMailmergeField()
+                        oMailmergeField.FieldName = oField.Name
+                        oMailmergeField.CaptionSerienmail = oField.Name
+                        oMailmergeField.ApplyFieldToSerienmail = True
 
-                        oListMailmergeFields.Add(oField1)
+                        oListMailmergeFields.Add(oMailmergeField)
                     Next
                 End With
             Else

@@ -150,13 +150,11 @@ Public Class clsInfoDocument
     End Sub
     Public Sub GetAttachedTemplateInfo()
         Dim eTemplate As Template
-        Dim eFullName As String
         If Not _Doc Is Nothing Then
             ' The attached template's full path is stored. For a document based on the default
             ' template, this is that template's path.
             eTemplate = _Doc.AttachedTemplate
-            eFullName = eTemplate.FullName
-            _AttachedTemplate = eFullName
+            _AttachedTemplate = eTemplate.FullName
         Else
             Throw New ArgumentNullException(_cErrorNoDocument)
         End If
@@ -167,7 +165,7 @@ Public Class clsInfoDocument
 
             ' Returns the mail-merge label whenever the document is in any merge state, whatever
             ' its file type.
-            _DocumentType = GetDocumenType(_Doc)
+            _DocumentType = GetDocumentType(_Doc)
         Else
             Throw New ArgumentNullException(_cErrorNoDocument)
 
@@ -214,7 +212,7 @@ Public Class clsInfoDocument
 
                 ' A document in the normal, non-merge state leaves every data-source field at its
                 ' previous value.
-                If Not (_Doc.MailMerge.State = CType(WdMailMergeState.wdNormalDocument, Integer)) Then
+                If Not (_Doc.MailMerge.State = WdMailMergeState.wdNormalDocument) Then
 
                     With _Doc.MailMerge
 
@@ -279,7 +277,7 @@ Public Class clsInfoDocument
     ''' A merge state takes priority over the file type. Plain documents, templates and framesets
     ''' get their own labels, and any other type returns an empty string.
     ''' </summary>
-    Private Function GetDocumenType(ByRef doc As Document) As String
+    Private Function GetDocumentType(ByRef doc As Document) As String
         Dim eType As String = ""
         Dim cDocumentTypeNormal As String = My.Resources.clsInfoDocumentStrings.DocumentTypeNormal
         Dim cDocumentTypeTemplate As String = My.Resources.clsInfoDocumentStrings.DocumentTypeTemplate
@@ -318,19 +316,19 @@ Public Class clsInfoDocument
         Dim cMessageUnknown As String = My.Resources.clsInfoDocumentStrings.MessageUnknown
 
         Select Case DataSourceType
-            Case 1
+            Case WdMailMergeDataSource.wdMergeInfoFromAccessDDE
                 eType = cMessageAccess
-            Case 2
+            Case WdMailMergeDataSource.wdMergeInfoFromExcelDDE
                 eType = cMessageExcel
-            Case 3
+            Case WdMailMergeDataSource.wdMergeInfoFromMSQueryDDE
                 eType = cMessageMSQuery
-            Case 4
+            Case WdMailMergeDataSource.wdMergeInfoFromODBC
                 eType = "ODBC"
-            Case 5
+            Case WdMailMergeDataSource.wdMergeInfoFromODSO
                 eType = cMessageODSO
-            Case 0
+            Case WdMailMergeDataSource.wdMergeInfoFromWord
                 eType = "Microsoft Word"
-            Case -1
+            Case WdMailMergeDataSource.wdNoMergeInfo
                 eType = cMessageNoMergeInfo
             Case Else
                 eType = cMessageUnknown
@@ -346,7 +344,7 @@ Public Class clsInfoDocument
         Dim eInDocumentTextBox As Boolean
         ' Needed because Exit For in the inner loop leaves only the field loop. This flag then
         ' ends the shape loop too.
-        Dim eCheckforfields As Boolean
+        Dim eCheckForFields As Boolean
         ' With no document set, the result is False and no exception is thrown.
         If Not _Doc Is Nothing Then
             If _Doc.Shapes.Count > 0 Then
@@ -356,14 +354,14 @@ Public Class clsInfoDocument
                             For Each vField As Field In voShape.TextFrame.TextRange.Fields
                                 If vField.Type = WdFieldType.wdFieldMergeField Then
                                     eInDocumentTextBox = True
-                                    eCheckforfields = True
+                                    eCheckForFields = True
                                     Exit For
                                 End If
                             Next
                         End If
 
                     End If
-                    If eCheckforfields = True Then Exit For
+                    If eCheckForFields = True Then Exit For
                 Next
             End If
         End If

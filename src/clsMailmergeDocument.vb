@@ -209,19 +209,19 @@ Partial Public Class clsMailmergeDocument
     ''' </summary>
     Public Function Prepare() As Boolean
         Prepare = False
-        Dim strMesageNoStyle As String = My.Resources.clsMailmergeDocumentStrings.MesageNoStyle
+        Dim strMessageNoStyle As String = My.Resources.clsMailmergeDocumentStrings.MessageNoStyle
         Try
             If CheckStyle() Then
                 If _RequiredMailMergeFields IsNot Nothing Then
                     ' The tag check keeps repeated calls from inserting a second field-list
                     ' control.
                     If Not ExistsContentControl(_cContentControlNameFields) Then
-                        CreateControlControlForMailMergeFields(_cContentControlNameFields, _cStylename, _RequiredMailMergeFields)
+                        CreateContentControlForMailMergeFields(_cContentControlNameFields, _cStylename, _RequiredMailMergeFields)
                     End If
                 End If
                 Prepare = True
             Else
-                _ErrorMessage = String.Format(strMesageNoStyle, _cStylename)
+                _ErrorMessage = String.Format(strMessageNoStyle, _cStylename)
             End If
         Catch ex As Exception
             Throw New Exception(ex.Message)
@@ -505,12 +505,11 @@ Partial Public Class clsMailmergeDocument
     End Sub
 
     ''' <summary>
-    ''' rngApn refers to the same Range object as rng, so SetRange also changes the caller's range.
+    ''' SetRange also changes the caller's range.
     ''' The page returned is the one holding the section's first character.
     ''' </summary>
     Private Function GetFromPageNumber(ByRef rng As Word.Range) As Integer
-        Dim rngApn As Word.Range = rng
-        With rngApn
+        With rng
             .SetRange(rng.Start, rng.Start + 1)
             GetFromPageNumber = .Information(Word.WdInformation.wdActiveEndPageNumber)
         End With
@@ -547,7 +546,7 @@ Partial Public Class clsMailmergeDocument
     ''' document or at the cursor. It holds one merge field per field, separated by
     ''' _cDelimiterControlRangeText, so after the merge its text is the record's values in that order.
     ''' </summary>
-    Private Sub CreateControlControlForMailMergeFields(ContentControlTag As String, StyleName As String, MailMergeFields As List(Of String))
+    Private Sub CreateContentControlForMailMergeFields(ContentControlTag As String, StyleName As String, MailMergeFields As List(Of String))
         Dim rng As Word.Range
         Dim rngField As Word.Range
         Dim objControl As Word.ContentControl
@@ -793,11 +792,11 @@ Partial Public Class clsMailmergeDocument
         End If
     End Function
 
-    Private Function GetIDCustomControl(TagName As String) As String
-        GetIDCustomControl = String.Empty
+    Private Function GetIDContentControl(TagName As String) As String
+        GetIDContentControl = String.Empty
         For Each cntrl As Word.ContentControl In _doc.ContentControls
             If String.Compare(cntrl.Tag, TagName, True) = 0 Then
-                GetIDCustomControl = cntrl.ID
+                GetIDContentControl = cntrl.ID
                 Exit For
             End If
         Next

@@ -229,7 +229,7 @@ Public Class clsPdfFile
         ' When the directory cannot be found or created, the method returns Nothing while
         ' _CreateNewPdfFile stays True, so callers must check the returned path itself.
         If blnCheck Then
-            strFilename = GetFilenamePfdfWithoutDirectory()
+            strFilename = GetFilenamePdfWithoutDirectory()
 
             Do
                 If intCount = 0 Then
@@ -260,7 +260,7 @@ Public Class clsPdfFile
 
     End Function
 
-    Private Function GetFilenamePfdfWithoutDirectory() As String
+    Private Function GetFilenamePdfWithoutDirectory() As String
 
         'Wenn in dem Namen der PDF-Datei Platzhalter vorkommen, dann werden diese jetzt repaliziert.
         'Bsp.: In der Datei "Serienbrief.docx" ist das Feld "FamName und das Feld "GivName".

@@ -89,7 +89,7 @@ Partial Public Class frmCreatePdf
         Dim createDocument As New clsCreateDocument
         Try
             createDocument.Messages = messages
-            createDocument.CreateDoumentForMessages()
+            createDocument.CreateDocumentForMessages()
         Catch ex As Exception
             result = False
             MessageBox.Show(ex.Message, _cApplication, MessageBoxButtons.OK, MessageBoxIcon.Information)

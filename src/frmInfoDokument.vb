@@ -54,9 +54,7 @@ Public Class frmInfoDokument
                 tboAbfrage.Text = .DatasourceQueryString
                 tboAnzahlFelder.Text = .DatafieldsCount.ToString
 
-                Dim CountRecords As Integer
-                CountRecords = .CountRecords
-                tboCountRecords.Text = CountRecords.ToString
+                tboCountRecords.Text = .CountRecords.ToString
             End With
 
         Catch ex As Exception
